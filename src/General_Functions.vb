@@ -31,8 +31,7 @@ Module General_Functions
 
 
         'Access current instance of ArcMap application
-        myType = Type.GetTypeFromProgID("esriFramework.AppRef")
-        myObj = Activator.CreateInstance(myType)
+        myObj = CreateObject("esriFramework.AppRef")
         pArcApplication = myObj
 
         'Show message and activate status bar
@@ -143,6 +142,23 @@ Module General_Functions
         'Return the Geometry
         Return pSymGeom
 
+    End Function
+
+    ''' <summary>
+    ''' A display transformation whose bounds and device frame both span the bitmap, so one unit is
+    ''' one pixel.
+    ''' </summary>
+    Public Function CreateTransFromDC(ByVal hDC As Integer, ByVal lWidth As Integer, ByVal lHeight As Integer) As ESRI.ArcGIS.Geometry.ITransformation
+        Dim pEnv As IEnvelope = New Envelope
+        pEnv.PutCoords(0, 0, lWidth, lHeight)
+        Dim deviceRect As tagRECT
+        deviceRect.right = lWidth
+        deviceRect.bottom = lHeight
+        Dim pDisplayTrans As IDisplayTransformation = New DisplayTransformation
+        pDisplayTrans.VisibleBounds = pEnv
+        pDisplayTrans.Bounds = pEnv
+        pDisplayTrans.DeviceFrame = deviceRect
+        Return pDisplayTrans
     End Function
 
 

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Math
 Imports System.Runtime.InteropServices
 Imports Microsoft.VisualBasic.Compatibility
-Imports MLCExceptionHandler.HandledExceptionManager
+Imports FENDEVEXExceptionHandler.HandledExceptionManager
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.esriSystem
@@ -13,8 +13,8 @@ Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.DataSourcesGDB
-Imports MLCExpressions
-Imports MLCMapSeries
+Imports FENDEVEXExpressions
+Imports FENDEVEXMapSeries
 Imports ESRI.ArcGIS.Framework
 
 <ComClass(LorvoNiaManager.ClassId, LorvoNiaManager.InterfaceId, LorvoNiaManager.EventsId), _
@@ -48,9 +48,9 @@ Public Class LorvoNiaManager
 
     Private PageIndexProperties As IPropertySet
 
-    Private m_pMapSeriesManager As MLCMapSeriesManager
+    Private m_pMapSeriesManager As FENDEVEXMapSeriesManager
 
-    Private m_pExpressionEvaluator As MLCExpressionEvaluator
+    Private m_pExpressionEvaluator As FENDEVEXExpressionEvaluator
 
     Private m_pMapSeriesFrame As IMapFrame
 
@@ -215,8 +215,8 @@ Public Class LorvoNiaManager
 #Region "Public Methods"
     Sub New()
         m_bIndexElementSet = False
-        m_pExpressionEvaluator = New MLCExpressionEvaluator
-        m_pMapSeriesManager = New MLCMapSeriesManager
+        m_pExpressionEvaluator = New FENDEVEXExpressionEvaluator
+        m_pMapSeriesManager = New FENDEVEXMapSeriesManager
 
         Dim pDataFrameKeyCharacterColor As IColor
 
@@ -281,9 +281,7 @@ Public Class LorvoNiaManager
             Dim pPropertySet As IPropertySet
             Dim oAppRefType As Type
 
-            oAppRefType = Type.GetTypeFromProgID("esriFramework.AppRef")
-
-            oAppRef = Activator.CreateInstance(oAppRefType)
+            oAppRef = CreateObject("esriFramework.AppRef")
             oApp = oAppRef
 
             Dim pMxDoc As IMxDocument
@@ -653,8 +651,7 @@ Public Class LorvoNiaManager
         Dim pArcMapApp As Type
         Dim pReference As Object
         Dim pApp As IApplication
-        pArcMapApp = Type.GetTypeFromProgID("esriFramework.AppRef")
-        pReference = Activator.CreateInstance(pArcMapApp)
+        pReference = CreateObject("esriFramework.AppRef")
         pApp = CType(pReference, IApplication)
         Dim pMxDoc As IMxDocument
         Dim pActiveView As IActiveView
@@ -682,13 +679,13 @@ Public Class LorvoNiaManager
             '=============================================================
             ' Indexes for a Page only!
             '=============================================================
-            Dim pMapSeriesManager As MLCMapSeriesManager
+            Dim pMapSeriesManager As FENDEVEXMapSeriesManager
             Dim pPageFeature As IFeature
             Dim pShape As IGeometry
             Dim pShapeSpatialReference As ISpatialReference
             Dim pPageIndexShapeSpatialReference As ISpatialReference
 
-            pMapSeriesManager = New MLCMapSeriesManager
+            pMapSeriesManager = New FENDEVEXMapSeriesManager
             pMapSeriesManager.Reset()
 
             pMapSeriesManager.SetMapFrame(m_pDataFrame)
@@ -1436,7 +1433,7 @@ Public Class LorvoNiaManager
         Dim pMapFrameMapGrids As IMapGrids
         Dim pMapGrid As IMapGrid
         Dim pSelriNexProperties As IPropertySet
-        Dim pMapSeriesManager As MLCMapSeriesManager
+        Dim pMapSeriesManager As FENDEVEXMapSeriesManager
         Dim pMxDocument As IMxDocument
         Dim pPageIndexProperties As IPropertySet
         Dim pPageLayout As IPageLayout
@@ -1461,9 +1458,7 @@ Public Class LorvoNiaManager
         '=========================
         ' Variable initialization
         '=========================
-        pObjectType = Type.GetTypeFromProgID("esriFramework.AppRef")
-
-        pObject = Activator.CreateInstance(pObjectType)
+        pObject = CreateObject("esriFramework.AppRef")
         pApp = CType(pObject, IApplication)
 
         pMxDocument = pApp.Document
@@ -1533,7 +1528,7 @@ Public Class LorvoNiaManager
         bValidMapSeriesFrame = False
 
         If bValid = True Then
-            pMapSeriesManager = New MLCMapSeriesManager
+            pMapSeriesManager = New FENDEVEXMapSeriesManager
             ' Page-only indexing needs a series frame that can draw pages; otherwise DrawPage
             ' indexes the whole frame.
             If pMapSeriesManager.IsMapSeriesFrame(pMapFrame) Then
@@ -2637,8 +2632,7 @@ FinishOff:
         Dim pArcMapApp As Type
         Dim pReference As Object
         Dim pApp As IApplication
-        pArcMapApp = Type.GetTypeFromProgID("esriFramework.AppRef")
-        pReference = Activator.CreateInstance(pArcMapApp)
+        pReference = CreateObject("esriFramework.AppRef")
         pApp = CType(pReference, IApplication)
 
         Dim a As Object

@@ -1,7 +1,5 @@
 Imports VB = Microsoft.VisualBasic
 
-<Runtime.InteropServices.ProgId("LorvoNia.PageIndexPropertyPage")> _
-<ComClass("72476E99-62F7-4BD4-A0A3-81B1F5898CAC", "F4881F89-3E08-45CB-A9F8-CBA6F937463C", "A1F19FE1-6E72-47E6-83C6-3E8499B176E7")> _
 Partial Public Class PageIndexPropertyPage
     Inherits System.Windows.Forms.UserControl
     Implements ESRI.ArcGIS.Framework.IComPropertyPage

@@ -1,4 +1,3 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PageIndexPropertyPage
     Inherits System.Windows.Forms.UserControl
 

@@ -9,7 +9,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
 
-<ComClass("72476E99-62F7-4BD4-A0A3-81B1F5898CAC", "F4881F89-3E08-45CB-A9F8-CBA6F937463C", "A1F19FE1-6E72-47E6-83C6-3E8499B176E7"), ProgId("LorvoNia.PageIndexPropertyPage")> Partial Public Class PageIndexPropertyPage
+Partial Public Class PageIndexPropertyPage
     Inherits UserControl
     Implements IComPropertyPage
 
@@ -40,12 +40,54 @@ Imports ESRI.ArcGIS.Display
 
     Dim m_PageIndexProperties As IPropertySet
     Dim m_PageIndexElement As IGroupElement
-    Dim m_pDataFrames As IMaps
-    Dim m_pIndexLayers As IEnumLayer
-    Dim m_pAnnotationLayers As IEnumLayer
-    Dim m_pDataFrame As IMap
-    Dim m_pMapSeriesManager As LorvoNiaManager
+    Dim m_pDataFrames As Collection
+    Dim m_pIndexLayers As Collection
+    Dim m_pAnnotationLayers As Collection
+    Dim m_pDataFrame As IMapFrame
+    Dim m_pMapSeriesManager As FENDEVEXMapSeries.FENDEVEXMapSeriesManager
     Dim m_pExpressionBuilder As FENDEVEXExpressions.IExpressionBuilder
+    Dim m_pMapSeriesFrames As Collection
+
+    Dim m_sDataFrameName As String
+    Dim m_sLayerName As String
+    Dim m_lListingSource As Integer
+    Dim m_lSelectionOption As Integer
+    Dim m_pColumnNames As IPropertySet
+    Dim m_pColumnsProperties As IPropertySet
+    Dim m_bDisplayLeftToRight As Boolean
+    Dim m_pColumnDisplayOrder As IPropertySet
+    Dim m_bSortColumns As Boolean
+    Dim m_pColumnSortOrder As IPropertySet
+    Dim m_bSortAscending As Boolean
+    Dim m_bRepeatColumns As Boolean
+    Dim m_dRepeatSpacing As Double
+    Dim m_bCombineListings As Boolean
+    Dim m_bCombineWithNewLine As Boolean
+    Dim m_sCombineDelimeter As String
+    Dim m_bCombineFirstAndLast As Boolean
+    Dim m_bClearRepeatingText As Boolean
+    Dim m_bAddStartingBreak As Boolean
+    Dim m_bWrapText As Boolean
+    Dim m_bIndexCenterOnly As Boolean
+    Dim m_bAllowFrameExpansion As Boolean
+    Dim m_bValidDataFrame As Boolean
+    Dim m_bValidLayer As Boolean
+    Dim m_bValidColumnDefinitions As Boolean
+    Dim m_bValidSizing As Boolean
+
+    Dim m_sLastColumnName As String
+    Dim m_pTmpColumnFontSymbol As ISimpleTextSymbol
+    Dim m_pTmpBackgroundSymbol As ISymbol
+    Dim m_pTmpAlternateBackgroundSymbol As ISymbol
+    Dim m_pTmpBreakFontSymbol As ISimpleTextSymbol
+    Dim m_pTmpTitleFontSymbol As ISimpleTextSymbol
+    Dim m_pTmpTitleBackgroundSymbol As ISymbol
+
+    Public Enum enumListingSource
+        Layer = 0
+        Annotation = 1
+        Graphics = 2
+    End Enum
 
     Dim m_dirtyFlag As Boolean = False
     Private m_pageSite As IComPropertyPageSite
@@ -129,9 +171,7 @@ Imports ESRI.ArcGIS.Display
                         Dim pApp As IApplication
                         ' AppRef gives the running application. If the refresh command is not
                         ' found by its UID, no redraw happens and no error is raised.
-                        Dim tAppRef As Type = Type.GetTypeFromProgID("esriFramework.AppRef")
-                        Dim oAppRef As Object = Activator.CreateInstance(tAppRef)
-                        pApp = CType(oAppRef, IApplication)
+                        pApp = CType(CreateObject("esriFramework.AppRef"), IApplication)
 
                         Dim pId As IUID = New UID
                         pId.Value = "FENDEVEXLayoutsCmds.RefreshLayout"

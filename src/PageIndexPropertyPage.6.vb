@@ -11,8 +11,6 @@ Imports ESRI.ArcGIS.Display
 Imports FENDEVEXMapSeries
 Imports FENDEVEXExpressions
 
-<System.Runtime.InteropServices.ProgId("LorvoNia.PageIndexPropertyPage"), _
- Microsoft.VisualBasic.ComClass("72476E99-62F7-4BD4-A0A3-81B1F5898CAC", "F4881F89-3E08-45CB-A9F8-CBA6F937463C", "A1F19FE1-6E72-47E6-83C6-3E8499B176E7")> _
 Partial Public Class PageIndexPropertyPage
     Inherits UserControl
     Implements ESRI.ArcGIS.Framework.IComPropertyPage
@@ -54,8 +52,7 @@ Partial Public Class PageIndexPropertyPage
 
         ' AppRef returns the running ArcMap application, so the document read here is the one
         ' being edited.
-        pAppType = System.Type.GetTypeFromProgID("esriFramework.AppRef")
-        pAppRef = System.Activator.CreateInstance(pAppType)
+        pAppRef = CreateObject("esriFramework.AppRef")
         pApp = pAppRef
 
         pMxDoc = pApp.Document

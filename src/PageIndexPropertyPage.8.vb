@@ -10,8 +10,6 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Display
 
-<ComClass("72476E99-62F7-4BD4-A0A3-81B1F5898CAC", "F4881F89-3E08-45CB-A9F8-CBA6F937463C", "A1F19FE1-6E72-47E6-83C6-3E8499B176E7"), _
- ProgId("LorvoNia.PageIndexPropertyPage")> _
 Partial Public Class PageIndexPropertyPage
     Inherits System.Windows.Forms.UserControl
     Implements ESRI.ArcGIS.Framework.IComPropertyPage
@@ -366,7 +364,7 @@ Partial Public Class PageIndexPropertyPage
         UpdateProperties()
     End Sub
 
-    Private Sub chkAllowFrameExpansion_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub chkAllowFrameExpansion_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkAllowFrameExpansion.CheckStateChanged
         If m_bInitializing Then Exit Sub
         ' Column-level options go through UpdateColumnProperties, which also calls
         ' UpdateProperties; page-level options call UpdateProperties directly.
@@ -380,13 +378,13 @@ Partial Public Class PageIndexPropertyPage
     End Sub
 
 
-    Private Sub chkBreakColumn_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub chkBreakColumn_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkBreakColumn.CheckStateChanged
         If m_bInitializing Then Exit Sub
         UpdateColumnProperties()
     End Sub
 
 
-    Private Sub chkBreakHeader_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub chkBreakHeader_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkBreakHeader.CheckStateChanged
         If m_bInitializing Then Exit Sub
         UpdateColumnProperties()
     End Sub
@@ -426,7 +424,7 @@ Partial Public Class PageIndexPropertyPage
     End Sub
 
 
-    Private Sub chkMissingHeaders_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub chkMissingHeaders_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkMissingHeaders.CheckStateChanged
         If m_bInitializing Then Exit Sub
         UpdateColumnProperties()
     End Sub

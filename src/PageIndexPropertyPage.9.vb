@@ -1,13 +1,10 @@
 Imports System.Runtime.InteropServices
 
-<ComClass("72476E99-62F7-4BD4-A0A3-81B1F5898CAC", "F4881F89-3E08-45CB-A9F8-CBA6F937463C", "A1F19FE1-6E72-47E6-83C6-3E8499B176E7"), _
-ProgId("LorvoNia.PageIndexPropertyPage"), _
-Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class PageIndexPropertyPage
     Inherits System.Windows.Forms.UserControl
     Implements ESRI.ArcGIS.Framework.IComPropertyPage
 
-    Private Sub cmdAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdd.Click
 
         ' This event is called when a column is going to be added.
 
@@ -85,7 +82,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdAlternateBackgroundSymbol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdAlternateBackgroundSymbol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAlternateBackgroundSymbol.Click
 
         'This select the alternate background symbol
 
@@ -122,7 +119,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdBreakFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdBreakFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBreakFont.Click
 
         Dim pSymSelector As ESRI.ArcGIS.DisplayUI.ISymbolSelector
 
@@ -158,7 +155,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdColumnBackgroundsymbol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdColumnBackgroundsymbol_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdColumnBackgroundsymbol.Click
 
         Dim pSymSelector As ESRI.ArcGIS.DisplayUI.ISymbolSelector
 
@@ -188,7 +185,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdColumnFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdColumnFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdColumnFont.Click
 
         Dim pSymSelector As ESRI.ArcGIS.DisplayUI.ISymbolSelector
 
@@ -222,24 +219,24 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdOrderBottom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOrderBottom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOrderBottom.Click
         ' Each move button passes a direction word to RearrangeColumnOrder.
         Call RearrangeColumnOrder("Bottom")
     End Sub
 
-    Private Sub cmdOrderDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOrderDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOrderDown.Click
         Call RearrangeColumnOrder("Down")
     End Sub
 
-    Private Sub cmdOrderTop_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOrderTop_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOrderTop.Click
         Call RearrangeColumnOrder("Top")
     End Sub
 
-    Private Sub cmdOrderUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdOrderUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOrderUp.Click
         Call RearrangeColumnOrder("Up")
     End Sub
 
-    Private Sub cmdRemove_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdRemove_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdRemove.Click
         Dim retVal As Object
         Dim sColumn As String
 
@@ -277,24 +274,24 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdSortBottom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSortBottom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSortBottom.Click
         ' Each sort button passes a direction word to RearrangeSortOrder.
         Call RearrangeSortOrder("Bottom")
     End Sub
 
-    Private Sub cmdSortDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSortDown_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSortDown.Click
         Call RearrangeSortOrder("Down")
     End Sub
 
-    Private Sub cmdSortTop_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSortTop_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSortTop.Click
         Call RearrangeSortOrder("Top")
     End Sub
 
-    Private Sub cmdSortUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSortUp_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSortUp.Click
         Call RearrangeSortOrder("Up")
     End Sub
 
-    Private Sub cmbTitleAlignment_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmbTitleAlignment_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbTitleAlignment.SelectedIndexChanged
 
         ' Ignore changes made while the page fills its own controls. Only user edits are
         ' saved.
@@ -305,7 +302,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateColumnProperties()
     End Sub
 
-    Private Sub cmdTitleBackground_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdTitleBackground_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTitleBackground.Click
 
         Dim pSymSelector As ESRI.ArcGIS.DisplayUI.ISymbolSelector
 
@@ -334,7 +331,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdTitleFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdTitleFont_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTitleFont.Click
 
         Dim pSymSelector As ESRI.ArcGIS.DisplayUI.ISymbolSelector
 
@@ -366,7 +363,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub lstListingColumns_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub lstListingColumns_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstListingColumns.SelectedIndexChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -394,7 +391,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub lstSortOrder_ItemCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ItemCheckEventArgs)
+    Private Sub lstSortOrder_ItemCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.ItemCheckEventArgs) Handles lstSortOrder.ItemCheck
 
         If m_bInitializing = True Then
             Exit Sub
@@ -408,7 +405,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtBottomMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtBottomMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtBottomMargin.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -418,7 +415,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtBreakSpacing_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtBreakSpacing_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtBreakSpacing.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -428,7 +425,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtColumnTitle_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtColumnTitle_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtColumnTitle.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -438,7 +435,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtColumnWidth_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtColumnWidth_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtColumnWidth.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -448,7 +445,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtCombineDelimeter_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtCombineDelimeter_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCombineDelimeter.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -460,7 +457,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtExpression_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub txtExpression_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles txtExpression.MouseClick
         ' Clicking the expression box opens the expression builder only while its button is
         ' enabled. A disabled button also blocks this route.
         If cmdExpression.Enabled Then
@@ -468,7 +465,7 @@ Partial Public Class PageIndexPropertyPage
         End If
     End Sub
 
-    Private Sub txtExpression_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtExpression_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtExpression.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -478,7 +475,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtGroupSpacing_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtGroupSpacing_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtGroupSpacing.TextChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -487,7 +484,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub txtLeftMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtLeftMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtLeftMargin.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -497,7 +494,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtRightMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtRightMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRightMargin.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -507,7 +504,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub txtTopMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtTopMargin_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtTopMargin.TextChanged
 
         If m_bInitializing = True Then
             Exit Sub
@@ -517,7 +514,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdColumnFontToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdColumnFontToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdColumnFontToAll.Click
 
         'this sets the font symbol to all columns
 
@@ -558,7 +555,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdBackgroundToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdBackgroundToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBackgroundToAll.Click
 
         Dim lColumn As Object
         Dim sColumnName As String
@@ -611,7 +608,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdMarginsToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdMarginsToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdMarginsToAll.Click
 
         Dim lColumn As Object
         Dim sColumnName As String
@@ -665,7 +662,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub cmdTitleSymbolsToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdTitleSymbolsToAll_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdTitleSymbolsToAll.Click
 
         'This sets the title symbols to all the columns
         Dim pTmpSymbol As ESRI.ArcGIS.esriSystem.IClone
@@ -707,7 +704,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub OptDisplayDirectionLtoR_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OptDisplayDirectionLtoR_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptDisplayDirectionLtoR.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -717,7 +714,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub OptDisplayDirectionRtoL_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OptDisplayDirectionRtoL_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptDisplayDirectionRtoL.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -725,7 +722,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub OptSortOrderAscending_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OptSortOrderAscending_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptSortOrderAscending.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -733,7 +730,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub OptSortOrderDescending_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OptSortOrderDescending_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles OptSortOrderDescending.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -741,7 +738,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub optCombineListingsNewLine_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optCombineListingsNewLine_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optCombineListingsNewLine.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -749,7 +746,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub optCombineListingsChar_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optCombineListingsChar_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optCombineListingsChar.CheckedChanged
         If m_bInitializing = True Then
             Exit Sub
         End If
@@ -757,7 +754,7 @@ Partial Public Class PageIndexPropertyPage
         Call UpdateProperties()
     End Sub
 
-    Private Sub optListingSourceFeature_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optListingSourceFeature_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optListingSourceFeature.CheckedChanged
 
         'bail if control is not checked
         If Not sender.Checked Then
@@ -819,7 +816,7 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
 
-    Private Sub optListingSourceAnno_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub optListingSourceAnno_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optListingSourceAnno.CheckedChanged
 
         'bail is control not checked
         If Not sender.Checked Then

@@ -2,6 +2,9 @@
 Partial Class PageIndexPropertyPage
     Inherits System.Windows.Forms.UserControl
 
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -1,0 +1,45 @@
+Imports ESRI.ArcGIS.Geodatabase
+Imports LorvoNia
+
+Public Class SortTests
+
+    Private Shared Function Sorted(ByVal ascending As Boolean, ParamArray names() As String) As List(Of String)
+        Dim fields As IFieldsEdit = New Fields
+        Dim field As IFieldEdit = New Field
+        field.Name = "NAME"
+        field.Type = esriFieldType.esriFieldTypeString
+        fields.AddField(field)
+        Dim table As ITable = New Table("Streets", fields)
+        For Each name In names
+            Dim row As IRow = table.CreateRow()
+            row.Value(table.FindField("NAME")) = name
+            row.Store()
+        Next
+        Dim sort As ITableSort = New TableSort
+        sort.Table = table
+        sort.Fields = "NAME"
+        sort.Ascending("NAME") = ascending
+        sort.Compare = New clsTableSortNumberAware
+        sort.Sort(Nothing)
+        Dim result As New List(Of String)
+        Dim cursor As ICursor = sort.Rows
+        Dim r As IRow = cursor.NextRow
+        Do Until r Is Nothing
+            result.Add(r.Value(table.FindField("NAME")))
+            r = cursor.NextRow
+        Loop
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub TableSortWithTheNumberAwareCallbackPutsSmallerNumbersFirst()
+        Assert.Equal({"Avenue 3", "Street 2", "Street 10"}, Sorted(True, "Street 10", "Avenue 3", "Street 2"))
+        Assert.Equal({"Street 10", "Street 2", "Avenue 3"}, Sorted(False, "Street 2", "Avenue 3", "Street 10"))
+    End Sub
+
+    <Fact>
+    Public Sub NumbersInsideWordsCompareAsNumbersAndWordsIgnoreCase()
+        Assert.Equal({"A2b", "A10b", "b 1", "B 2"}, Sorted(True, "A10b", "B 2", "A2b", "b 1"))
+    End Sub
+
+End Class
