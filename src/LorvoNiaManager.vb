@@ -987,7 +987,7 @@ Public Class LorvoNiaManager
             'Break Section
             '==============
             If a = 0 Then
-                If NeedsTopMostBreak() Then
+                If NeedsTopMostBreak(vRowOID) Then
                     pElement = MakeBreakGroup(vRowOID, pDrawPoint, pDisplay, bAlternateBackground)
                     If bCreateBreak = True Then
                         dMarginOffset = WrapOffset(pElement, pDisplay)
@@ -1412,8 +1412,8 @@ Public Class LorvoNiaManager
 
     ''' <summary>
     ''' Resolves the data frame, series state, index grid, listing layer and column expressions.
-    ''' Returns True only when the frame, layer and columns are all valid. With PersistValues True
-    ''' the results are copied to the member fields; with False it only checks.
+    ''' Returns True only when the frame, layer, columns and column widths are all valid. With
+    ''' PersistValues True the results are copied to the member fields; with False it only checks.
     ''' </summary>
     Private Function CheckElementProperties(ByRef IndexElement As IGroupElement, ByRef PersistValues As Boolean) As Boolean
 
@@ -1571,8 +1571,8 @@ Public Class LorvoNiaManager
         bLayerFound = False
 
         If bDataFrameConnection = True Then
-            ' Listing source 0 is a feature layer, 1 an annotation layer, 2 a graphics sub-layer
-            ' found by name.
+            ' Listing source 0 is a feature layer, 1 an annotation layer, 2 the basic graphics
+            ' layer ("<Default>") or a graphics sub-layer found by name.
             Select Case lListingSource
                 Case 0
                     'Datasource
@@ -1597,6 +1597,7 @@ Public Class LorvoNiaManager
                     pMap = pSeriesFrame.Map
                     pComGraphicsLayer = CType(pMap.BasicGraphicsLayer, ICompositeGraphicsLayer)
                     pComLayer = CType(pComGraphicsLayer, ICompositeLayer)
+                    bLayerFound = (sLayerName = "<Default>")
                     For a = 0 To pComLayer.Count - 1
                         If pComLayer.Layer(a).Name = sLayerName Then
                             bLayerFound = True
@@ -1622,8 +1623,7 @@ Public Class LorvoNiaManager
             End If
         End If
 
-        ' Sizing is always treated as valid here.
-        bValidSizing = True
+        bValidSizing = CheckColumnSizing(IndexElement, PersistValues)
 
         bCanDrawMapFrame = bDataFrameConnection And bIndexLayerConnection And bValidColumns And bValidSizing
 
@@ -2376,11 +2376,12 @@ FinishOff:
         MakeBackgroundsSameHeight(dHeight, pGroupElement)
 
         If m_bDisplayLeftToRight = False Then
+            dXShift = GetElementWidth(pGroupElement, pDisplay)
             For a = 0 To pGroupElement.ElementCount - 1
                 pRowElement = pGroupElement.Element(a)
                 ' Same mirror as in MakeRowGroup, so title cells line up with the reversed row
                 ' cells.
-                Call MoveElementX(pRowElement, GetElementWidth(pGroupElement, pDisplay) - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
+                Call MoveElementX(pRowElement, dXShift - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
             Next a
         End If
 
@@ -2459,11 +2460,12 @@ FinishOff:
         MakeBackgroundsSameHeight(dHeight, pGroupElement)
 
         If m_bDisplayLeftToRight = False Then
+            dXShift = GetElementWidth(pGroupElement, pDisplay)
             For a = 0 To pGroupElement.ElementCount - 1
                 pRowElement = pGroupElement.Element(a)
                 ' Same mirror as in MakeRowGroup, so break cells line up with the reversed row
                 ' cells.
-                Call MoveElementX(pRowElement, GetElementWidth(pGroupElement, pDisplay) - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
+                Call MoveElementX(pRowElement, dXShift - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
             Next a
         End If
 
@@ -2530,12 +2532,13 @@ FinishOff:
         MakeBackgroundsSameHeight(dHeight, pGroupElement)
 
         If m_bDisplayLeftToRight = False Then
+            dXShift = GetElementWidth(pGroupElement, pDisplay)
             For a = 0 To pGroupElement.ElementCount - 1
                 pRowElement = pGroupElement.Element(a)
                 ' Mirrors each column cell inside the row so column order reverses for
                 ' right-to-left display. The formula is the same as the frame-level mirror, but
-                ' relative to the group width and pUpperLeft.X.
-                Call MoveElementX(pRowElement, GetElementWidth(pGroupElement, pDisplay) - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
+                ' relative to the group width (taken before any cell moves) and pUpperLeft.X.
+                Call MoveElementX(pRowElement, dXShift - GetElementWidth(pRowElement, pDisplay) - (2 * (pRowElement.Geometry.Envelope.XMin - pUpperLeft.X)))
             Next a
         End If
 
@@ -3445,7 +3448,7 @@ FinishOff:
 
     End Function
 
-    Private Function NeedsTopMostBreak() As Boolean
+    Private Function NeedsTopMostBreak(ByRef vRowOID As Object) As Boolean
         Dim bReturn As Boolean
         Dim a As Object
         Dim pColumnProperties As IPropertySet
@@ -3468,7 +3471,7 @@ FinishOff:
             bBreakCol = pColumnProperties.GetProperty("BreakColumn")
             pRow2 = m_pTempSavedListings.GetProperty(vKey(a))
             If bBreakCol = True Then
-                sCurrentFirstGroupID = Left(CStr(pRow2.GetProperty(CStr(1))), 1)
+                sCurrentFirstGroupID = Left(CStr(pRow2.GetProperty(CStr(vRowOID))), 1)
                 If IsNumeric(sCurrentFirstGroupID) = False Then
                     bReturn = True
                     Exit For
