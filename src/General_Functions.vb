@@ -25,7 +25,6 @@ Module General_Functions
         ' Every failure in this routine is ignored, including AppRef creation outside ArcMap. In
         ' that case no call below has any effect.
         On Error Resume Next
-        Dim myType As Type
         Dim myObj As Object
         Dim pArcApplication As IApplication
 

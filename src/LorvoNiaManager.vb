@@ -279,7 +279,6 @@ Public Class LorvoNiaManager
             Dim oAppRef As Object
             Dim oApp As IApplication
             Dim pPropertySet As IPropertySet
-            Dim oAppRefType As Type
 
             oAppRef = CreateObject("esriFramework.AppRef")
             oApp = oAppRef
@@ -648,7 +647,6 @@ Public Class LorvoNiaManager
         Dim sFieldName As String
         Dim sStartSorting As String
 
-        Dim pArcMapApp As Type
         Dim pReference As Object
         Dim pApp As IApplication
         pReference = CreateObject("esriFramework.AppRef")
@@ -1437,7 +1435,6 @@ Public Class LorvoNiaManager
         Dim pMxDocument As IMxDocument
         Dim pPageIndexProperties As IPropertySet
         Dim pPageLayout As IPageLayout
-        Dim pObjectType As Type
         Dim pObject As Object
         Dim pApp As IApplication
         Dim pIndexGrid As IIndexGrid
@@ -2632,7 +2629,6 @@ FinishOff:
 
     Private Function PopulateRowsValuesPropertySet(ByRef pCursor As ICursor, ByRef pTable As ITable) As IPropertySet
 
-        Dim pArcMapApp As Type
         Dim pReference As Object
         Dim pApp As IApplication
         pReference = CreateObject("esriFramework.AppRef")

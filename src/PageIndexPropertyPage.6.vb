@@ -43,7 +43,6 @@ Partial Public Class PageIndexPropertyPage
         cmbAnnotationLayer.SelectedIndex = 0
         cmbLabelLayer.SelectedIndex = 0
 
-        Dim pAppType As System.Type
         Dim pAppRef As Object
         Dim pApp As ESRI.ArcGIS.Framework.IApplication
 

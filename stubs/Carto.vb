@@ -166,7 +166,6 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Interface IPage
         Property Units() As esriUnits
-        Sub PutCustomSize(ByVal Width As Double, ByVal Height As Double)
         Sub QuerySize(ByRef Width As Double, ByRef Height As Double)
     End Interface
 
@@ -755,11 +754,6 @@ Namespace ESRI.ArcGIS.Carto
                 m_eUnits = value
             End Set
         End Property
-
-        Public Sub PutCustomSize(ByVal Width As Double, ByVal Height As Double) Implements IPage.PutCustomSize
-            m_dWidth = Width
-            m_dHeight = Height
-        End Sub
 
         Public Sub QuerySize(ByRef Width As Double, ByRef Height As Double) Implements IPage.QuerySize
             Width = m_dWidth

@@ -109,9 +109,6 @@ Namespace ESRI.ArcGIS.Display
         Property Rotation() As Double
         Property Units() As esriUnits
         Property Resolution() As Double
-        ReadOnly Property ScaleRatio() As Double
-        Function ToMapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint
-        Sub FromMapPoint(ByVal mapPoint As IPoint, ByRef X As Integer, ByRef Y As Integer)
         ''' <summary>esriTransformToDevice: mapRect to deviceRect; esriTransformToMap: deviceRect to mapRect.</summary>
         Sub TransformRect(ByVal mapRect As IEnvelope, ByRef deviceRect As tagRECT, ByVal options As Integer)
     End Interface
@@ -325,28 +322,6 @@ Namespace ESRI.ArcGIS.Display
                 m_pVisibleBounds = CopyEnvelope(value)
             End Set
         End Property
-
-        ''' <summary>Map units per inch of map over inches per device frame width.</summary>
-        Public ReadOnly Property ScaleRatio() As Double Implements IDisplayTransformation.ScaleRatio
-            Get
-                Dim pConverter As IUnitConverter = New UnitConverter
-                Return pConverter.ConvertUnits(m_pVisibleBounds.Width, Units, esriUnits.esriInches) / ((DeviceFrame.right - DeviceFrame.left) / Resolution)
-            End Get
-        End Property
-
-        Public Function ToMapPoint(ByVal X As Integer, ByVal Y As Integer) As IPoint Implements IDisplayTransformation.ToMapPoint
-            Dim dX As Double, dY As Double
-            DeviceToMap(X, Y, dX, dY)
-            ToMapPoint = New ESRI.ArcGIS.Geometry.Point
-            ToMapPoint.PutCoords(dX, dY)
-        End Function
-
-        Public Sub FromMapPoint(ByVal mapPoint As IPoint, ByRef X As Integer, ByRef Y As Integer) Implements IDisplayTransformation.FromMapPoint
-            Dim dX As Double, dY As Double
-            MapToDevice(mapPoint.X, mapPoint.Y, dX, dY)
-            X = CInt(dX)
-            Y = CInt(dY)
-        End Sub
 
         ''' <summary>Each way gives the bounding box of the four transformed corners.</summary>
         Public Sub TransformRect(ByVal mapRect As IEnvelope, ByRef deviceRect As tagRECT, ByVal options As Integer) Implements IDisplayTransformation.TransformRect

@@ -172,15 +172,12 @@ Namespace ESRI.ArcGIS.ArcMapUI
         ReadOnly Property ActiveView() As IActiveView
         ReadOnly Property Maps() As IMaps
         ReadOnly Property PageLayout() As IPageLayout
-        ReadOnly Property FocusMap() As IMap
     End Interface
 
     ''' <summary>The document: its maps and the page layout, which is the active view. The focus map
     ''' is the first map unless set.</summary>
     Public Class MxDocument
         Implements IMxDocument, ESRI.ArcGIS.Framework.IDocument
-
-        Private m_pFocusMap As IMap
 
         Public ReadOnly Property Maps() As IMaps = New Maps Implements IMxDocument.Maps
         Public ReadOnly Property PageLayout() As IPageLayout = New PageLayout Implements IMxDocument.PageLayout
@@ -190,16 +187,6 @@ Namespace ESRI.ArcGIS.ArcMapUI
             Get
                 Return CType(PageLayout, IActiveView)
             End Get
-        End Property
-
-        Public Property FocusMap() As IMap Implements IMxDocument.FocusMap
-            Get
-                If m_pFocusMap Is Nothing AndAlso Maps.Count > 0 Then Return Maps(0)
-                Return m_pFocusMap
-            End Get
-            Set(ByVal value As IMap)
-                m_pFocusMap = value
-            End Set
         End Property
     End Class
 

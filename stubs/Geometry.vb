@@ -90,7 +90,6 @@ Namespace ESRI.ArcGIS.Geometry
     End Interface
 
     Public Interface IPointCollection
-        ReadOnly Property PointCount() As Integer
         ReadOnly Property Point(ByVal i As Integer) As IPoint
         Sub AddPoint(ByVal inPoint As IPoint, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing)
     End Interface
@@ -409,12 +408,6 @@ Namespace ESRI.ArcGIS.Geometry
             MyBase.New(dimension, type)
         End Sub
 
-        Public ReadOnly Property PointCount() As Integer Implements IPointCollection.PointCount
-            Get
-                Return Pts.Count
-            End Get
-        End Property
-
         ''' <summary>A copy of vertex i.</summary>
         Public ReadOnly Property Point(ByVal i As Integer) As IPoint Implements IPointCollection.Point
             Get
@@ -486,10 +479,6 @@ Namespace ESRI.ArcGIS.Geometry
             End If
             outPoint.PutCoords(c.X, c.Y)
         End Sub
-    End Class
-
-    Public Class PolylineClass
-        Inherits Polyline
     End Class
 
     ''' <summary>A polygon of one ring.</summary>

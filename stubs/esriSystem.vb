@@ -175,8 +175,4 @@ Namespace ESRI.ArcGIS.esriSystem
         End Function
     End Class
 
-    Public Class SetClass
-        Inherits [Set]
-    End Class
-
 End Namespace
