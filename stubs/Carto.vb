@@ -52,8 +52,6 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IActiveView
         Property Extent() As IEnvelope
         ReadOnly Property ScreenDisplay() As IScreenDisplay
-        ReadOnly Property GraphicsContainer() As IGraphicsContainer
-        Sub Refresh()
     End Interface
 
     Public Interface IGraphicsContainer
@@ -702,16 +700,6 @@ Namespace ESRI.ArcGIS.Carto
                 Return m_pDisplay
             End Get
         End Property
-
-        Public ReadOnly Property GraphicsContainer() As IGraphicsContainer Implements IActiveView.GraphicsContainer
-            Get
-                Return CType(BasicGraphicsLayer, IGraphicsContainer)
-            End Get
-        End Property
-
-        ''' <summary>Nothing is drawn here.</summary>
-        Public Sub Refresh() Implements IActiveView.Refresh
-        End Sub
     End Class
 
     Public Class Maps
@@ -811,16 +799,6 @@ Namespace ESRI.ArcGIS.Carto
                 Return m_pDisplay
             End Get
         End Property
-
-        Public ReadOnly Property GraphicsContainer() As IGraphicsContainer Implements IActiveView.GraphicsContainer
-            Get
-                Return Me
-            End Get
-        End Property
-
-        ''' <summary>Nothing is drawn here.</summary>
-        Public Sub Refresh() Implements IActiveView.Refresh
-        End Sub
 
         Public Overrides Sub AddElement(ByVal Element As IElement, ByVal zorder As Integer)
             MyBase.AddElement(Element, zorder)
