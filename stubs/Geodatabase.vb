@@ -141,8 +141,6 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     ''' <summary>A join of two tables: what the display table of a joined layer is.</summary>
     Public Interface IRelQueryTable
-        ReadOnly Property SourceTable() As ITable
-        ReadOnly Property DestinationTable() As ITable
     End Interface
 
     Public Interface IDataset
