@@ -949,8 +949,13 @@ Public Class LorvoNiaManager
         dMarginOffset = 0
         bMakeRowbackgroundsSameHeight = False
 
-        For a = 0 To vKeys.Count - 1
-            vRowOID = vKeys2(a)
+        ' One pass past the last listing places a last row that was carried to a new column.
+        For a = 0 To vKeys.Count
+            If a = vKeys.Count Then
+                If bFirstRowToJob = False Then Exit For
+            Else
+                vRowOID = vKeys2(a)
+            End If
 
             If Right(CStr(CInt(lColStep)), 1) = "0" Then
                 General_Functions.UpdateStatusBar("Placing listings on layout: " & CStr(lColStep), False, False, True)
@@ -1071,6 +1076,7 @@ Public Class LorvoNiaManager
                 pDrawPoint.Y = pDrawPoint.Y - GetElementHeight(pElement, pDisplay) - dMarginOffset
                 bAlternateBackground = Not bAlternateBackground
                 bFirstRowToJob = False
+                If a = vKeys.Count Then Exit For
             End If
 
             '==========================

@@ -491,7 +491,9 @@ Partial Public Class PageIndexPropertyPage
 
         If m_bInitializing Then Exit Sub
         ' Every layer list is reset to its "<None>" sentinel, because the layers of the previous
-        ' frame do not apply to the new one.
+        ' frame do not apply to the new one. The lists' handlers stay quiet meanwhile, so that
+        ' m_sLayerName keeps the earlier layer for the lookup below.
+        m_bInitializing = True
         cmbIndexLayer.Items.Clear()
         cmbIndexLayer.Items.Add("<None>")
         cmbAnnotationLayer.Items.Clear()
@@ -501,6 +503,7 @@ Partial Public Class PageIndexPropertyPage
         cmbIndexLayer.Text = "<None>"
         cmbAnnotationLayer.Text = "<None>"
         cmbLabelLayer.Text = "<None>"
+        m_bInitializing = False
         txtExpression.Text = ""
         m_sDataFrameName = cmbDataFrame.Text
         If cmbDataFrame.Text <> "<None>" Then

@@ -142,6 +142,17 @@ Public Class ManagerLayoutTests
     End Sub
 
     <Fact>
+    Public Sub ALastRowThatOverflowsOpensANewColumnGroupUnderItsTitle()
+        Dim streets = String.Join(";", Enumerable.Range(1, 10).Select(Function(i) "Street " & i & ",100," & i * 20))
+        Dim element = Draw(Box(0.5, 0.5, 6.5, 1.64), streets, Setting("RepeatSpacing", 0.25, "AllowFrameExpansion", True, "Listing.ColumnWidth", 1.7, "Listing.Title", "Streets", "Listing.BreakColumn", False), {New String() {"Listing", "[NAME]"}})
+        Dim placed = Groups(element, "ROWGROUP"), titles = Groups(element, "TITLEGROUP")
+        Assert.Equal(Enumerable.Range(1, 10).Select(Function(i) "Street " & i), Rows(element))
+        Assert.Equal(4, titles.Count)
+        Assert.Equal(Env(titles(3)).XMin, Env(placed(9)).XMin, 6)
+        Assert.Equal(Env(titles(3)).YMin, Env(placed(9)).YMax, 6)
+    End Sub
+
+    <Fact>
     Public Sub AnIndexWhoseColumnsAreWiderThanItsFrameCannotBeDrawn()
         Dim doc = StartDocument()
         AddLayer(doc.Maps.Item(0), "Streets", esriGeometryType.esriGeometryPolyline, New Dictionary(Of String, IGeometry) From {{"Main St", Line(100, 100, 200, 100)}})

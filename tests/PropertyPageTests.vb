@@ -17,6 +17,7 @@ Public Class PropertyPageTests
     Private element As IGroupElement
     Private page As PageIndexPropertyPage
     Private siteChanges As Integer
+    Private inset As IMap
 
     Public Sub PageChanged() Implements IComPropertyPageSite.PageChanged
         siteChanges += 1
@@ -45,7 +46,8 @@ Public Class PropertyPageTests
         map.AddLayer(group)
         CType(map.BasicGraphicsLayer, ICompositeGraphicsLayer).AddLayer("Labels", Nothing)
         Dim frames As IGroupElement = New GroupElement
-        frames.AddElement(New MapFrame With {.Name = "Inset", .Geometry = Box(8, 8, 9, 9), .Map = New Map With {.Name = "Inset"}})
+        inset = New Map With {.Name = "Inset"}
+        frames.AddElement(New MapFrame With {.Name = "Inset", .Geometry = Box(8, 8, 9, 9), .Map = inset})
         CType(doc.PageLayout, IGraphicsContainer).AddElement(frames, 0)
         element = AddPageIndex(doc, Box(0.5, 0.5, 8, 4.5), "Streets", 0, {"Listing", "[NAME]"}, {"Grid", "$$ROW-$$COLUMN"}, {"Page", "$$CENTERX"})
         If change IsNot Nothing Then change(Settings(element))
@@ -277,6 +279,16 @@ Public Class PropertyPageTests
         page.cmbDataFrame.SelectedIndex = 0
         Assert.Equal({False}, OwnEnabled(tab))
         Assert.Equal({"<None>"}, Items(page.cmbLabelLayer))
+    End Sub
+
+    <Fact>
+    Public Sub AnotherFrameHoldingALayerOfTheSameNameKeepsItChosen()
+        Open()
+        AddLayer(inset, "Streets", esriGeometryType.esriGeometryPolyline, New Dictionary(Of String, IGeometry) From {{"Elm St", Line(0, 0, 1, 1)}})
+        Assert.Empty(Seen(Sub() page.cmbDataFrame.SelectedIndex = 2))
+        Assert.Equal("Streets", page.cmbIndexLayer.Text)
+        Assert.Equal({True}, OwnEnabled(page.SSTabPageIndexProperties.TabPages(1)))
+        Assert.Equal({"Inset", "Streets"}, {Stored("DataFrameName"), Stored("LayerName")})
     End Sub
 
     <Fact>
