@@ -19,7 +19,7 @@ Module Program
         Dim streets As New Dictionary(Of String, IGeometry) From {
             {"Main St", Line(50, 700, 1150, 700)}, {"Oak Ave", Line(300, 100, 300, 750)},
             {"Street 10", Line(900, 50, 1000, 350)}, {"Street 2", Line(100, 200, 350, 200)}}
-        AddLayer(map, "Streets", esriGeometryType.esriGeometryPolyline, streets)
+        AddLayer(map, "Streets", streets)
         Dim element = AddPageIndex(doc, Box(0.5, 0.5, 8, 4.5), "Streets", 0, {"Listing", "[NAME]"}, {"Grid", "$$ROW-$$COLUMN"})
 
         ' The property sheet, as the host shows it for the selected element.

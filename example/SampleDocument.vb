@@ -39,10 +39,10 @@ Public Module SampleDocument
     End Function
 
     ''' <summary>A feature layer of the given shapes with a NAME field, added to the map.</summary>
-    Public Function AddLayer(ByVal map As IMap, ByVal name As String, ByVal shapeType As esriGeometryType, ByVal features As IEnumerable(Of KeyValuePair(Of String, IGeometry))) As IFeatureLayer
+    Public Function AddLayer(ByVal map As IMap, ByVal name As String, ByVal features As IEnumerable(Of KeyValuePair(Of String, IGeometry))) As IFeatureLayer
         Dim fields As IFieldsEdit = New Fields
         fields.AddField(New Field With {.Name = "NAME", .Type = esriFieldType.esriFieldTypeString, .Length = 50})
-        Dim featureClass As IFeatureClass = New FeatureClass(name, shapeType, fields)
+        Dim featureClass As IFeatureClass = New FeatureClass(name, fields)
         For Each item In features
             Dim feature As IFeature = featureClass.CreateFeature
             feature.Value(featureClass.FindField("NAME")) = item.Key

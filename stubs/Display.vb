@@ -25,17 +25,14 @@ Namespace ESRI.ArcGIS.Display
         esriTVATop = 0
         esriTVACenter = 1
         esriTVABaseline = 2
-        esriTVABottom = 3
     End Enum
 
     Public Enum esriScreenCache
-        esriAllScreenCaches = -2
         esriNoScreenCache = -1
     End Enum
 
     Public Enum esriDisplayTransformationEnum
         esriTransformPosition = 1
-        esriTransformSize = 2
         esriTransformToMap = 4
         esriTransformToDevice = 8
     End Enum
@@ -378,16 +375,12 @@ Namespace ESRI.ArcGIS.Display
         Public Property DisplayTransformation() As IDisplayTransformation = New DisplayTransformation Implements IDisplay.DisplayTransformation
         ''' <summary>A number standing for the device; text measuring does not read it.</summary>
         Public Property hDC() As Integer Implements IDisplay.hDC
-        ''' <summary>True between StartDrawing and FinishDrawing.</summary>
-        Public Property IsDrawing() As Boolean
 
         Public Sub StartDrawing(ByVal hDC As Integer, ByVal cacheID As Short) Implements IDisplay.StartDrawing
             Me.hDC = hDC
-            IsDrawing = True
         End Sub
 
         Public Sub FinishDrawing() Implements IDisplay.FinishDrawing
-            IsDrawing = False
         End Sub
     End Class
 

@@ -161,16 +161,12 @@ Namespace FENDEVEXExceptionHandler
 
         Public Enum UserErrorDefaultButton
             [Default] = 0
-            Button1 = 1
-            Button2 = 2
-            Button3 = 3
         End Enum
 
         ''' <summary>A message box with the three texts and the exception's message.</summary>
         Public Shared Function ShowDialog(ByVal whatHappened As String, ByVal howUserAffected As String, ByVal whatUserCanDo As String, ByVal ex As Exception, ByVal buttons As MessageBoxButtons, ByVal icon As MessageBoxIcon, ByVal defaultButton As UserErrorDefaultButton) As DialogResult
             Dim sText As String = String.Join(vbCrLf, New String() {whatHappened, howUserAffected, whatUserCanDo, ex?.Message}.Where(Function(t) Not String.IsNullOrWhiteSpace(t)).Select(Function(t) t.Trim()))
-            Dim pDefault As MessageBoxDefaultButton = If(defaultButton = UserErrorDefaultButton.Button3, MessageBoxDefaultButton.Button3, If(defaultButton = UserErrorDefaultButton.Button2, MessageBoxDefaultButton.Button2, MessageBoxDefaultButton.Button1))
-            Return MessageBox.Show(sText, "Error", buttons, icon, pDefault)
+            Return MessageBox.Show(sText, "Error", buttons, icon)
         End Function
 
     End Class

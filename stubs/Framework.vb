@@ -119,23 +119,16 @@ Namespace ESRI.ArcGIS.Framework
     Public Class AnimationProgressor
         Implements IAnimationProgressor
 
-        Public Property Visible() As Boolean
-        Public Property Playing() As Boolean
-
         Public Sub Show() Implements IAnimationProgressor.Show
-            Visible = True
         End Sub
 
         Public Sub Hide() Implements IAnimationProgressor.Hide
-            Visible = False
         End Sub
 
         Public Sub Play(Optional ByVal startFrame As Integer = 0, Optional ByVal endFrame As Integer = -1, Optional ByVal repeat As Integer = -1) Implements IAnimationProgressor.Play
-            Playing = True
         End Sub
 
         Public Sub [Stop]() Implements IAnimationProgressor.Stop
-            Playing = False
         End Sub
     End Class
 

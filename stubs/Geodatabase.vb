@@ -9,26 +9,13 @@ Imports ESRI.ArcGIS.Geometry
 Namespace ESRI.ArcGIS.Geodatabase
 
     Public Enum esriFieldType
-        esriFieldTypeSmallInteger = 0
-        esriFieldTypeInteger = 1
-        esriFieldTypeSingle = 2
-        esriFieldTypeDouble = 3
         esriFieldTypeString = 4
-        esriFieldTypeDate = 5
         esriFieldTypeOID = 6
         esriFieldTypeGeometry = 7
     End Enum
 
     Public Enum esriSpatialRelEnum
-        esriSpatialRelUndefined = 0
         esriSpatialRelIntersects = 1
-        esriSpatialRelEnvelopeIntersects = 2
-        esriSpatialRelIndexIntersects = 3
-        esriSpatialRelTouches = 4
-        esriSpatialRelOverlaps = 5
-        esriSpatialRelCrosses = 6
-        esriSpatialRelWithin = 7
-        esriSpatialRelContains = 8
     End Enum
 
     Public Enum esriDatasetType
@@ -113,7 +100,6 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface IFeatureClass
         ReadOnly Property Fields() As IFields
         ReadOnly Property ShapeFieldName() As String
-        ReadOnly Property ShapeType() As esriGeometryType
         Function FindField(ByVal Name As String) As Integer
         Function CreateFeature() As IFeature
         Function Search(ByVal filter As IQueryFilter, ByVal Recycling As Boolean) As IFeatureCursor
@@ -468,25 +454,15 @@ Namespace ESRI.ArcGIS.Geodatabase
             Dim pSpatial As ISpatialFilter = TryCast(pFilter, ISpatialFilter)
             If pSpatial IsNot Nothing AndAlso pSpatial.Geometry Is Nothing Then pSpatial = Nothing
             Dim lShape As Integer = If(pSpatial Is Nothing OrElse String.IsNullOrEmpty(pSpatial.GeometryField), ShapeField, FindField(pSpatial.GeometryField))
-            Return m_colRows.Where(Function(v) pWhere.Matches(v) AndAlso (pSpatial Is Nothing OrElse Relates(pSpatial.Geometry, TryCast(v(lShape), IGeometry), pSpatial.SpatialRel))) _
+            Return m_colRows.Where(Function(v) pWhere.Matches(v) AndAlso (pSpatial Is Nothing OrElse Intersects(pSpatial.Geometry, TryCast(v(lShape), IGeometry)))) _
                 .Select(Function(v) NewRow(Copy(v)))
         End Function
 
-        ''' <summary>The relation of the filter geometry g to the shape f.</summary>
-        Private Shared Function Relates(ByVal g As IGeometry, ByVal f As IGeometry, ByVal eRel As esriSpatialRelEnum) As Boolean
+        ''' <summary>Whether the filter geometry g intersects the shape f (the one relation the
+        ''' project asks for).</summary>
+        Private Shared Function Intersects(ByVal g As IGeometry, ByVal f As IGeometry) As Boolean
             If f Is Nothing OrElse f.IsEmpty Then Return False
-            Dim pOperator As IRelationalOperator = CType(g, IRelationalOperator)
-            Select Case eRel
-                Case esriSpatialRelEnum.esriSpatialRelIntersects : Return Not pOperator.Disjoint(f)
-                Case esriSpatialRelEnum.esriSpatialRelEnvelopeIntersects, esriSpatialRelEnum.esriSpatialRelIndexIntersects
-                    Dim e1 As IEnvelope = g.Envelope, e2 As IEnvelope = f.Envelope
-                    Return e1.XMin <= e2.XMax AndAlso e2.XMin <= e1.XMax AndAlso e1.YMin <= e2.YMax AndAlso e2.YMin <= e1.YMax
-                Case esriSpatialRelEnum.esriSpatialRelContains : Return pOperator.Contains(f)
-                Case esriSpatialRelEnum.esriSpatialRelWithin : Return pOperator.Within(f)
-                Case esriSpatialRelEnum.esriSpatialRelCrosses : Return pOperator.Crosses(f)
-                Case esriSpatialRelEnum.esriSpatialRelOverlaps : Return pOperator.Overlaps(f)
-                Case Else : Throw New NotSupportedException("Spatial relation " & eRel.ToString())
-            End Select
+            Return Not CType(g, IRelationalOperator).Disjoint(f)
         End Function
 
         ''' <summary>Values as stored or read: geometries cloned, so rows never share them.</summary>
@@ -520,11 +496,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         Inherits Table
         Implements IFeatureClass
 
-        Private ReadOnly m_eShapeType As esriGeometryType
-
-        Public Sub New(ByVal name As String, ByVal shapeType As esriGeometryType, ByVal fields As IFields)
+        Public Sub New(ByVal name As String, ByVal fields As IFields)
             MyBase.New(name, WithShape(fields))
-            m_eShapeType = shapeType
         End Sub
 
         Private Shared Function WithShape(ByVal pGiven As IFields) As IFields
@@ -541,12 +514,6 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public ReadOnly Property ShapeFieldName() As String Implements IFeatureClass.ShapeFieldName
             Get
                 Return Fields.Field(ShapeField).Name
-            End Get
-        End Property
-
-        Public ReadOnly Property ShapeType() As esriGeometryType Implements IFeatureClass.ShapeType
-            Get
-                Return m_eShapeType
             End Get
         End Property
 

@@ -9,28 +9,20 @@ Imports NTS = NetTopologySuite.Geometries
 Namespace ESRI.ArcGIS.Geometry
 
     Public Enum esriGeometryDimension
-        esriGeometryNoDimension = -1
         esriGeometry0Dimension = 1
         esriGeometry1Dimension = 2
         esriGeometry2Dimension = 4
-        esriGeometry25Dimension = 5
-        esriGeometry3Dimension = 6
     End Enum
 
     Public Enum esriGeometryType
-        esriGeometryNull = 0
         esriGeometryPoint = 1
-        esriGeometryMultipoint = 2
         esriGeometryPolyline = 3
         esriGeometryPolygon = 4
         esriGeometryEnvelope = 5
-        esriGeometryBag = 17
     End Enum
 
     Public Enum esriSegmentExtension
         esriNoExtension = 0
-        esriExtendTangentAtFrom = 1
-        esriExtendTangentAtTo = 4
     End Enum
 
     Public Interface ISpatialReference
@@ -80,7 +72,6 @@ Namespace ESRI.ArcGIS.Geometry
         Inherits IGeometry
         Property FromPoint() As IPoint
         Property ToPoint() As IPoint
-        ReadOnly Property Length() As Double
         Sub QueryPoint(ByVal extension As esriSegmentExtension, ByVal DistanceAlongCurve As Double, ByVal asRatio As Boolean, ByVal outPoint As IPoint)
     End Interface
 
@@ -108,7 +99,6 @@ Namespace ESRI.ArcGIS.Geometry
         Function Crosses(ByVal other As IGeometry) As Boolean
         Function Overlaps(ByVal other As IGeometry) As Boolean
         Function Disjoint(ByVal other As IGeometry) As Boolean
-        Function Within(ByVal other As IGeometry) As Boolean
     End Interface
 
     Public Interface ITransform2D
@@ -232,10 +222,6 @@ Namespace ESRI.ArcGIS.Geometry
 
         Public Function Disjoint(ByVal other As IGeometry) As Boolean Implements IRelationalOperator.Disjoint
             Return Relate(other, Function(a, b) a.Disjoint(b))
-        End Function
-
-        Public Function Within(ByVal other As IGeometry) As Boolean Implements IRelationalOperator.Within
-            Return Relate(other, Function(a, b) a.Within(b))
         End Function
     End Class
 
@@ -456,27 +442,13 @@ Namespace ESRI.ArcGIS.Geometry
             End Set
         End Property
 
-        Public ReadOnly Property Length() As Double Implements IPolyline.Length
-            Get
-                Return ToNts(Me).Length
-            End Get
-        End Property
-
         ''' <summary>Puts in outPoint the point at that distance (or ratio of the length) along the line;
-        ''' beyond an end it stops at the end unless extension extends the end segment's tangent.</summary>
+        ''' beyond an end it stops at the end.</summary>
         Public Sub QueryPoint(ByVal extension As esriSegmentExtension, ByVal DistanceAlongCurve As Double, ByVal asRatio As Boolean, ByVal outPoint As IPoint) Implements IPolyline.QueryPoint
             Dim line As NTS.Geometry = ToNts(Me)
             If line.IsEmpty Then outPoint.SetEmpty() : Return
             Dim d As Double = If(asRatio, DistanceAlongCurve * line.Length, DistanceAlongCurve)
-            Dim n As Integer = Pts.Count
-            Dim c As NTS.Coordinate
-            If d < 0 AndAlso (extension And esriSegmentExtension.esriExtendTangentAtFrom) <> 0 Then
-                c = New NTS.LineSegment(Pts(0), Pts(1)).PointAlong(d / Pts(0).Distance(Pts(1)))
-            ElseIf d > line.Length AndAlso (extension And esriSegmentExtension.esriExtendTangentAtTo) <> 0 Then
-                c = New NTS.LineSegment(Pts(n - 2), Pts(n - 1)).PointAlong(1 + (d - line.Length) / Pts(n - 2).Distance(Pts(n - 1)))
-            Else
-                c = New LengthIndexedLine(line).ExtractPoint(Math.Max(0, Math.Min(d, line.Length)))
-            End If
+            Dim c As NTS.Coordinate = New LengthIndexedLine(line).ExtractPoint(Math.Max(0, Math.Min(d, line.Length)))
             outPoint.PutCoords(c.X, c.Y)
         End Sub
     End Class

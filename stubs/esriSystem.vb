@@ -3,7 +3,6 @@
 Namespace ESRI.ArcGIS.esriSystem
 
     Public Enum esriUnits
-        esriUnknownUnits = 0
         esriInches = 1
         esriPoints = 2
         esriFeet = 3
@@ -14,7 +13,6 @@ Namespace ESRI.ArcGIS.esriSystem
         esriCentimeters = 8
         esriMeters = 9
         esriKilometers = 10
-        esriDecimalDegrees = 11
         esriDecimeters = 12
     End Enum
 

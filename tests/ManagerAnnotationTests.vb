@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports LorvoNia
 Imports LorvoNia.Example.SampleDocument
 
-''' <summary>J3 annotation and J4 graphic text listings. The map (0..1200 x 0..800) has a 3 x 2 grid:
+''' <summary>Listings of annotation and of graphic text. The map (0..1200 x 0..800) has a 3 x 2 grid:
 ''' rows A (top) and B, columns 1..3, cells 400 map units square.</summary>
 Public Class ManagerAnnotationTests
 
@@ -78,7 +78,7 @@ Public Class ManagerAnnotationTests
     Public Sub AnIndexCannotBeDrawnFromALayerOfTheWrongKindOrAMissingSublayer()
         Dim doc = StartDocument()
         Dim map As IMap = doc.Maps.Item(0)
-        AddLayer(map, "Streets", esriGeometryType.esriGeometryPolyline, {New KeyValuePair(Of String, IGeometry)("Main St", Line(50, 700, 1150, 700))})
+        AddLayer(map, "Streets", {New KeyValuePair(Of String, IGeometry)("Main St", Line(50, 700, 1150, 700))})
         Dim manager As New LorvoNiaManager
         Assert.False(manager.CanDrawIndex(AddPageIndex(doc, Box(0.5, 0.5, 8, 4.5), "Streets", 1, {"Listing", "$$ANNOTATION"})))
         Assert.False(manager.CanDrawIndex(AddPageIndex(doc, Box(0.5, 0.5, 8, 4.5), "Streets", 2, {"Listing", "$$ANNOTATION"})))

@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports LorvoNia
 Imports LorvoNia.Example.SampleDocument
 
-''' <summary>J7 layout rules. The map (0..1200 x 0..800) has a 3 x 2 grid: rows A (top) and B,
+''' <summary>How the rows are sorted, merged and laid out in the frame. The map (0..1200 x 0..800) has a 3 x 2 grid: rows A (top) and B,
 ''' columns 1..3, cells 400 map units square. Each street is a short line at (x, y).</summary>
 Public Class ManagerLayoutTests
 
@@ -22,7 +22,7 @@ Public Class ManagerLayoutTests
             Dim parts = street.Split(","c)
             features.Add(New KeyValuePair(Of String, IGeometry)(parts(0), Line(parts(1), parts(2), parts(1) + 50, parts(2))))
         Next
-        AddLayer(doc.Maps.Item(0), "Streets", esriGeometryType.esriGeometryPolyline, features)
+        AddLayer(doc.Maps.Item(0), "Streets", features)
         Dim element = AddPageIndex(doc, frame, "Streets", 0, columns)
         If setup IsNot Nothing Then setup(CType(CType(element, IElementProperties).CustomProperty, IPropertySet).GetProperty("SelriNexProperties").GetProperty("PageIndexProperties"))
         Dim manager As New LorvoNiaManager
@@ -155,7 +155,7 @@ Public Class ManagerLayoutTests
     <Fact>
     Public Sub AnIndexWhoseColumnsAreWiderThanItsFrameCannotBeDrawn()
         Dim doc = StartDocument()
-        AddLayer(doc.Maps.Item(0), "Streets", esriGeometryType.esriGeometryPolyline, New Dictionary(Of String, IGeometry) From {{"Main St", Line(100, 100, 200, 100)}})
+        AddLayer(doc.Maps.Item(0), "Streets", New Dictionary(Of String, IGeometry) From {{"Main St", Line(100, 100, 200, 100)}})
         Dim manager As New LorvoNiaManager
         Assert.False(manager.CanDrawIndex(AddPageIndex(doc, Box(0.5, 0.5, 3.5, 4.5), "Streets", 0, ListingAndGrid)))
         Assert.True(manager.CanDrawIndex(AddPageIndex(doc, Box(0.5, 0.5, 4.5, 4.5), "Streets", 0, ListingAndGrid)))

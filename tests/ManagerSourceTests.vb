@@ -19,7 +19,7 @@ Public Class ManagerSourceTests
     Private Sub Sample(ByVal streets As Object()(), ParamArray columns()() As String)
         m_pDoc = StartDocument()
         m_pMap = m_pDoc.Maps.Item(0)
-        m_pLayer = AddLayer(m_pMap, "Streets", esriGeometryType.esriGeometryPolyline,
+        m_pLayer = AddLayer(m_pMap, "Streets",
             streets.Select(Function(s) New KeyValuePair(Of String, IGeometry)(s(0), Line(s.Skip(1).Select(Function(v) CDbl(v)).ToArray))))
         m_pElement = AddPageIndex(m_pDoc, Box(0.5, 0.5, 8, 4.5), "Streets", 0, columns)
     End Sub
@@ -78,7 +78,7 @@ Public Class ManagerSourceTests
     Public Sub PageOnlyListingIndexesTheMapSeriesPage()
         Sample({New Object() {"West", 100, 100, 300, 300}, New Object() {"Across", 300, 200, 500, 200},
                 New Object() {"East", 900, 500, 1100, 700}}, {"Name", "[NAME]"})
-        AddLayer(m_pMap, "Pages", esriGeometryType.esriGeometryPolygon, {New KeyValuePair(Of String, IGeometry)("1", Area(0, 0, 400, 400)),
+        AddLayer(m_pMap, "Pages", {New KeyValuePair(Of String, IGeometry)("1", Area(0, 0, 400, 400)),
             New KeyValuePair(Of String, IGeometry)("2", Area(800, 400, 1200, 800))})
         Dim series As IPropertySet = New PropertySet, selriNex As IPropertySet = New PropertySet, custom As IPropertySet = New PropertySet
         series.SetProperty("IndexLayerName", "Pages")

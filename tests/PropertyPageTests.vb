@@ -38,11 +38,11 @@ Public Class PropertyPageTests
         Dim doc = StartDocument()
         Dim map As IMap = doc.Maps.Item(0)
         Dim shapes As New Dictionary(Of String, IGeometry) From {{"Main St", Line(50, 700, 1150, 700)}}
-        AddLayer(map, "Streets", esriGeometryType.esriGeometryPolyline, shapes)
+        AddLayer(map, "Streets", shapes)
         map.AddLayer(New FDOGraphicsLayer With {.Name = "Anno"})
         map.AddLayer(New CoverageAnnotationLayer With {.Name = "Cover"})
         Dim group As New GroupLayer
-        group.Add(AddLayer(New Map, "Parcels", esriGeometryType.esriGeometryPolyline, shapes))
+        group.Add(AddLayer(New Map, "Parcels", shapes))
         map.AddLayer(group)
         CType(map.BasicGraphicsLayer, ICompositeGraphicsLayer).AddLayer("Labels", Nothing)
         Dim frames As IGroupElement = New GroupElement
@@ -284,7 +284,7 @@ Public Class PropertyPageTests
     <Fact>
     Public Sub AnotherFrameHoldingALayerOfTheSameNameKeepsItChosen()
         Open()
-        AddLayer(inset, "Streets", esriGeometryType.esriGeometryPolyline, New Dictionary(Of String, IGeometry) From {{"Elm St", Line(0, 0, 1, 1)}})
+        AddLayer(inset, "Streets", New Dictionary(Of String, IGeometry) From {{"Elm St", Line(0, 0, 1, 1)}})
         Assert.Empty(Seen(Sub() page.cmbDataFrame.SelectedIndex = 2))
         Assert.Equal("Streets", page.cmbIndexLayer.Text)
         Assert.Equal({True}, OwnEnabled(page.SSTabPageIndexProperties.TabPages(1)))

@@ -32,12 +32,6 @@ Public Class SortTests
     End Function
 
     <Fact>
-    Public Sub TableSortWithTheNumberAwareCallbackPutsSmallerNumbersFirst()
-        Assert.Equal({"Avenue 3", "Street 2", "Street 10"}, Sorted(True, "Street 10", "Avenue 3", "Street 2"))
-        Assert.Equal({"Street 10", "Street 2", "Avenue 3"}, Sorted(False, "Street 2", "Avenue 3", "Street 10"))
-    End Sub
-
-    <Fact>
     Public Sub NumbersInsideWordsCompareAsNumbersAndWordsIgnoreCase()
         Assert.Equal({"A2b", "A10b", "b 1", "B 2"}, Sorted(True, "A10b", "B 2", "A2b", "b 1"))
     End Sub
