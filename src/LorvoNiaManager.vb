@@ -949,7 +949,7 @@ Public Class LorvoNiaManager
         dMarginOffset = 0
         bMakeRowbackgroundsSameHeight = False
 
-        ' One pass past the last listing places a last row that was carried to a new column.
+        ' One pass past the last listing places the last row when it was carried over.
         For a = 0 To vKeys.Count
             If a = vKeys.Count Then
                 If bFirstRowToJob = False Then Exit For
