@@ -3,7 +3,7 @@ Imports LorvoNia
 
 Public Class SortTests
 
-    Private Shared Function Sorted(ByVal ascending As Boolean, ParamArray names() As String) As List(Of String)
+    Private Shared Function Sorted(ParamArray names() As String) As List(Of String)
         Dim fields As IFieldsEdit = New Fields
         Dim field As IFieldEdit = New Field
         field.Name = "NAME"
@@ -18,7 +18,7 @@ Public Class SortTests
         Dim sort As ITableSort = New TableSort
         sort.Table = table
         sort.Fields = "NAME"
-        sort.Ascending("NAME") = ascending
+        sort.Ascending("NAME") = True
         sort.Compare = New clsTableSortNumberAware
         sort.Sort(Nothing)
         Dim result As New List(Of String)
@@ -33,7 +33,7 @@ Public Class SortTests
 
     <Fact>
     Public Sub NumbersInsideWordsCompareAsNumbersAndWordsIgnoreCase()
-        Assert.Equal({"A2b", "A10b", "b 1", "B 2"}, Sorted(True, "A10b", "B 2", "A2b", "b 1"))
+        Assert.Equal({"A2b", "A10b", "b 1", "B 2"}, Sorted("A10b", "B 2", "A2b", "b 1"))
     End Sub
 
 End Class
