@@ -162,7 +162,7 @@ Friend Class CryptoX
         End Set
     End Property
 
-    Public Function Decrypt(ByRef Encrypted As String) As String
+    Public Function Decrypt(ByVal Encrypted As String) As String
 
         mErrorMsg = ""
 
@@ -183,6 +183,7 @@ Friend Class CryptoX
 
         If AsHex Then
             Encrypted = ConvertStringFromHex(Encrypted)
+            If mErrorMsg <> "" Then Exit Function
         End If
 
         Decrypt = EncryptDecrypt(Encrypted, Keyword, False, Method)
@@ -241,7 +242,7 @@ Friend Class CryptoX
 
         If CBool(lSuccess) = False Then
             mErrorMsg = ERROR_CREATING_HASH
-            Exit Function
+            GoTo CleanUpAndExit
         End If
 
         lBytesHash = Len(sKeyRoot)
@@ -251,7 +252,7 @@ Friend Class CryptoX
 
         If CBool(lSuccess) = False Then
             mErrorMsg = ERROR_CREATING_HASH_DATA
-            Exit Function
+            GoTo CleanUpAndExit
         End If
 
         If Method = EncryptionMethod.BlockEncryption Then
@@ -267,7 +268,7 @@ Friend Class CryptoX
 
         If CBool(lSuccess) = False Then
             mErrorMsg = ERROR_DERIVING_KEY
-            Exit Function
+            GoTo CleanUpAndExit
         End If
 
         lTBytes = Len(sText)
@@ -282,7 +283,7 @@ Friend Class CryptoX
 
             If CBool(lSuccess) = False Then
                 mErrorMsg = ERROR_ENCRYPTING_DATA
-                Exit Function
+                GoTo CleanUpAndExit
             End If
 
         Else
@@ -294,7 +295,7 @@ Friend Class CryptoX
 
             If CBool(lSuccess) = False Then
                 mErrorMsg = ERROR_DECRYPTING_DATA
-                Exit Function
+                GoTo CleanUpAndExit
             End If
 
         End If

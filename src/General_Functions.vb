@@ -76,42 +76,45 @@ Module General_Functions
 
         'Get the hDC and create a new Transformation and Symbol Geometry
         Dim hDC As IntPtr = graphi.GetHdc()
-        Dim symbolGeometry As ESRI.ArcGIS.Geometry.IGeometry = Nothing
-        Dim leftMargin As Integer = 0
+        Try
+            Dim symbolGeometry As ESRI.ArcGIS.Geometry.IGeometry = Nothing
+            Dim leftMargin As Integer = 0
 
-        If Not (hDC = IntPtr.Zero) Then
-            Dim env As ESRI.ArcGIS.Geometry.IEnvelope = New ESRI.ArcGIS.Geometry.Envelope
+            If Not (hDC = IntPtr.Zero) Then
+                Dim env As ESRI.ArcGIS.Geometry.IEnvelope = New ESRI.ArcGIS.Geometry.Envelope
 
-            If TypeOf symbol Is ESRI.ArcGIS.Display.IMarkerSymbol Then
-                ' Marker and line previews use only the half from height/2 to height. For example,
-                ' width 40 and height 20 give an envelope (0,10)-(40,20), so a marker is drawn at
-                ' its centroid (20,15).
-                env.PutCoords(leftMargin, (height - leftMargin) / 2.0, (width - leftMargin), (height - leftMargin))
-            ElseIf TypeOf symbol Is ESRI.ArcGIS.Display.ITextSymbol Then
-                env.PutCoords(leftMargin, (height - leftMargin) / 2.0, width - leftMargin, (height - leftMargin))
-            ElseIf TypeOf symbol Is ESRI.ArcGIS.Display.ILineSymbol Or TypeOf symbol Is ESRI.ArcGIS.Display.ITextSymbol Then
-                env.PutCoords(leftMargin, (height - leftMargin) / 2.0, (width - leftMargin), (height - leftMargin))
-            Else
-                env.PutCoords(leftMargin, leftMargin, width - leftMargin, height - leftMargin)
+                If TypeOf symbol Is ESRI.ArcGIS.Display.IMarkerSymbol Then
+                    ' Marker and line previews use only the half from height/2 to height. For example,
+                    ' width 40 and height 20 give an envelope (0,10)-(40,20), so a marker is drawn at
+                    ' its centroid (20,15).
+                    env.PutCoords(leftMargin, (height - leftMargin) / 2.0, (width - leftMargin), (height - leftMargin))
+                ElseIf TypeOf symbol Is ESRI.ArcGIS.Display.ITextSymbol Then
+                    env.PutCoords(leftMargin, (height - leftMargin) / 2.0, width - leftMargin, (height - leftMargin))
+                ElseIf TypeOf symbol Is ESRI.ArcGIS.Display.ILineSymbol Or TypeOf symbol Is ESRI.ArcGIS.Display.ITextSymbol Then
+                    env.PutCoords(leftMargin, (height - leftMargin) / 2.0, (width - leftMargin), (height - leftMargin))
+                Else
+                    env.PutCoords(leftMargin, leftMargin, width - leftMargin, height - leftMargin)
+                End If
+                Dim trans As ESRI.ArcGIS.Geometry.ITransformation = CreateTransFromDC(CInt(hDC), width, height)
+                symbolGeometry = CreateSymShape(symbol, env)
+
+                'Set up the symbol, draw and then reset the DC
+                If Not (trans Is Nothing) And Not (symbolGeometry Is Nothing) Then
+                    ' SetupDC, Draw and ResetDC must stay paired and in this order. ResetDC must run
+                    ' before the hDC is released below.
+                    symbol.SetupDC(CInt(hDC), trans)
+                    symbol.Draw(symbolGeometry)
+                    symbol.ResetDC()
+                Else
+                    Err.Raise(-2147214496, "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
+                End If
             End If
-            Dim trans As ESRI.ArcGIS.Geometry.ITransformation = CreateTransFromDC(CInt(hDC), width, height)
-            symbolGeometry = CreateSymShape(symbol, env)
-
-            'Set up the symbol, draw and then reset the DC
-            If Not (trans Is Nothing) And Not (symbolGeometry Is Nothing) Then
-                ' SetupDC, Draw and ResetDC must stay paired and in this order. ResetDC must run
-                ' before the hDC is released below.
-                symbol.SetupDC(CInt(hDC), trans)
-                symbol.Draw(symbolGeometry)
-                symbol.ResetDC()
-            Else
-                Err.Raise(-2147214496, "basDrawSymbol.DrawToDC", "Could not create required Transformation or Geometry for this draw operation.")
-            End If
-        End If
-        ' The Graphics object cannot be used or disposed while its hDC is held, so release it
-        ' first.
-        graphi.ReleaseHdc(hDC)
-        graphi.Dispose()
+        Finally
+            ' The Graphics object cannot be used or disposed while its hDC is held, so release it
+            ' first.
+            graphi.ReleaseHdc(hDC)
+            graphi.Dispose()
+        End Try
 
         Return bitmap
 

@@ -424,9 +424,9 @@ Public Class LorvoNiaManager
                     pElementProperties2 = CType(pElement, IElementProperties)
                     sWrapCurrentName = pElementProperties2.Name
 
-                    ' The index frame is excluded by name, so any other element sharing that name
-                    ' is excluded too.
-                    If sWrapCurrentName = sIndexCurrentName Then
+                    ' The index frame itself is excluded; every other element is an obstacle,
+                    ' whatever its name.
+                    If pElement Is pElement2 Then
                         'is a index element
                     Else
                         pEnv = New Envelope
@@ -620,6 +620,7 @@ Public Class LorvoNiaManager
         Dim vCarriedRowOID As Object
         Dim vCarriedPreviousRowOID As Object
         Dim dMarginOffset As Object
+        Dim dMoreOffset As Object
 
         Dim pClone As IClone
         Dim pColumnProperties As IPropertySet
@@ -1001,10 +1002,11 @@ Public Class LorvoNiaManager
                     dProjEndFrame = dProjSection + GetElementHeight(pElement, pDisplay) + dMarginOffset
                     If dProjEndFrame <= dElementHeight Then
                         If bCreateBreak = True Then
-                            dMarginOffset = WrapOffset(pElement, pDisplay)
-                            If dMarginOffset > 0 Then
-                                Call MoveElementY(pElement, dMarginOffset)
+                            dMoreOffset = WrapOffset(pElement, pDisplay)
+                            If dMoreOffset > 0 Then
+                                Call MoveElementY(pElement, dMoreOffset)
                             End If
+                            dMarginOffset = dMarginOffset + dMoreOffset
                         End If
                         dProjSection = dProjSection + GetElementHeight(pElement, pDisplay) + dMarginOffset
                         m_pIndexElement.AddElement(pElement)
@@ -1157,12 +1159,12 @@ Public Class LorvoNiaManager
 
                 'when adding a new section the projected start has to fit into the width or shift to the right
                 '=====================================================
-                dColWidth = dColWidth + GetElementWidth(pElement, pDisplay)
-                ' A new column starts only while one more column width plus spacing stays inside
-                ' the frame. Example: frame 8, row width 2.5, spacing 0.25. After the first column
-                ' 2.5 + 0.25 + 2.5 = 5.25 < 8, and after the second 5 + 0.25 + 2.5 = 7.75 < 8.
-                ' After the third 7.5 + 0.25 + 2.5 = 10.25 fails.
-                If dColWidth + m_dRepeatSpacing + GetElementWidth(pElement, pDisplay) < dElementWidth Then
+                dColWidth = dColWidth + GetElementWidth(pElement, pDisplay) + m_dRepeatSpacing
+                ' A new column starts only while one more column width, after the columns and
+                ' spacings so far, stays inside the frame. Example: frame 8, row width 2.5, spacing
+                ' 0.2. After the first column 2.7 + 2.5 = 5.2 < 8, and after the second 5.4 + 2.5
+                ' = 7.9 < 8. After the third 8.1 + 2.5 = 10.6 fails.
+                If dColWidth + GetElementWidth(pElement, pDisplay) < dElementWidth Then
                     If m_bRepeatColumns = True Then
                         pDrawPoint.Y = pPtEnv.Y
                         pDrawPoint.X = pDrawPoint.X + GetElementWidth(pElement, pDisplay) + m_dRepeatSpacing
@@ -2152,8 +2154,10 @@ FinishOff:
 
             Do While vCurrentPosition <= vLength
                 sCurrentChar = Mid(sExpression, CInt(vCurrentPosition), 1)
-                If sCurrentChar = vbCrLf Then
+                If sCurrentChar = vbCr Or sCurrentChar = vbLf Then
+                    sLabelString = sLabelString & sCurrentChar
                     bNewLine = True
+                    bWordStarted = False
                     sCurrentChar = " "
                 End If
 
@@ -2956,13 +2960,14 @@ FinishOff:
                             bOver2 = True
                             bOver3 = True
 
-                            ' From here on, errors anywhere in this procedure are skipped. A test
-                            ' that fails keeps its preset True.
+                            ' Errors in these three tests are skipped. A test that fails keeps its
+                            ' preset True.
                             On Error Resume Next
                             bOver1 = pRelationalOperator.Contains(pGeometry)
                             bOver2 = pRelationalOperator.Crosses(pGeometry)
 
                             bOver3 = pRelationalOperator.Overlaps(pGeometry)
+                            On Error GoTo 0
 
                             If bOver1 = False And bOver2 = False And bOver3 = False Then
                                 bPass = False
@@ -3516,10 +3521,10 @@ FinishOff:
         Do While bLoopRepeat = True
             For lStep2 = 1 To m_pWrapGeometries.Count
                 pWrapEnv = CType(m_pWrapGeometries.Item(lStep2), IEnvelope)
-                ' Counts as overlap when one of the element's Y edges lies inside the obstacle's Y
-                ' range and one of its X edges lies inside the obstacle's X range.
-                If ((pRelEnv2.YMin >= pWrapEnv.YMin And pRelEnv2.YMin <= pWrapEnv.YMax) Or (pRelEnv2.YMax >= pWrapEnv.YMin And pRelEnv2.YMax <= pWrapEnv.YMax)) And _
-                    ((pRelEnv2.XMin >= pWrapEnv.XMin And pRelEnv2.XMin <= pWrapEnv.XMax) Or (pRelEnv2.XMax >= pWrapEnv.XMin And pRelEnv2.XMax <= pWrapEnv.XMax)) Then
+                ' Counts as overlap when the element's Y range meets the obstacle's Y range and its X
+                ' range meets the obstacle's X range, also when one holds the other.
+                If (pRelEnv2.YMin <= pWrapEnv.YMax And pRelEnv2.YMax >= pWrapEnv.YMin) And _
+                    (pRelEnv2.XMin <= pWrapEnv.XMax And pRelEnv2.XMax >= pWrapEnv.XMin) Then
                     bOverlap = True
                     Exit For
                 End If

@@ -241,13 +241,14 @@ Partial Public Class PageIndexPropertyPage
     ''' <summary>
     ''' Moves the selected display-order entry one step or to an end. Move_Renamed is "Up", "Down",
     ''' "Top" or "Bottom"; any other value leaves the list as it is but still rebuilds
-    ''' m_pColumnDisplayOrder and saves. An empty list exits without saving anything.
+    ''' m_pColumnDisplayOrder and saves. An empty list or one with no entry selected exits
+    ''' without saving anything.
     ''' </summary>
     Private Sub RearrangeColumnOrder(ByRef Move_Renamed As String)
 
         'this function rearranges the listbox list
 
-        If lstDisplayOrder.Items.Count = 0 Then Exit Sub
+        If lstDisplayOrder.Items.Count = 0 Or lstDisplayOrder.SelectedIndex < 0 Then Exit Sub
 
         Dim i As Object
         Dim iIndex As Integer, sItemToMove As String, iTotalItems As Integer
@@ -305,7 +306,7 @@ Partial Public Class PageIndexPropertyPage
 
         'this function rearranges the listbox list
 
-        If lstSortOrder.Items.Count = 0 Then Exit Sub
+        If lstSortOrder.Items.Count = 0 Or lstSortOrder.SelectedIndex < 0 Then Exit Sub
 
         Dim i As Object
         Dim iIndex As Integer, sItemToMove As String, iTotalItems As Integer, bCheckValue As Boolean

@@ -259,16 +259,15 @@ Partial Public Class PageIndexPropertyPage
 
         m_bInitializing = True
         Call UpdateColumnLists()
-        Call PopulateColumnProperties()
+        If m_pColumnsProperties.Count > 0 Then Call PopulateColumnProperties()
         m_bInitializing = False
 
         ' Record the column now shown before selecting index 0. The SelectedIndexChanged
         ' raised by SetSelected then saves into that column, which the controls already match,
-        ' and shows the first column.
+        ' and shows the first column. With no column left there is nothing to select.
         m_sLastColumnName = lstListingColumns.Text
 
-        ' Selecting index 0 needs at least one column left in the list.
-        lstListingColumns.SetSelected(0, True)
+        If lstListingColumns.Items.Count > 0 Then lstListingColumns.SetSelected(0, True)
 
         Call UpdateProperties()
 

@@ -102,8 +102,8 @@ Imports ESRI.ArcGIS.Geodatabase
     Dim v2Value As Object
     v1 = CObj(value1)
     v2 = CObj(value2)
-    SpaceDelimitedV1 = Split(CStr(v1), " ", -1, CompareMethod.Text)
-    SpaceDelimitedV2 = Split(CStr(v2), " ", -1, CompareMethod.Text)
+    SpaceDelimitedV1 = Split(CStr(If(IsDBNull(v1), "", v1)), " ", -1, CompareMethod.Text)
+    SpaceDelimitedV2 = Split(CStr(If(IsDBNull(v2), "", v2)), " ", -1, CompareMethod.Text)
     value1ItemCount = UBound(SpaceDelimitedV1)
     value2ItemCount = UBound(SpaceDelimitedV2)
     If value1ItemCount > value2ItemCount Then
@@ -140,10 +140,10 @@ Imports ESRI.ArcGIS.Geodatabase
 
     If (LngResult = 0) And (value1ItemCount > value2ItemCount) Then
       'This only gets executed when the first characters match
-      LngResult = -1
+      LngResult = 1
     ElseIf (LngResult = 0) And (value1ItemCount < value2ItemCount) Then
       'This only gets executed when the first characters match
-      LngResult = 1
+      LngResult = -1
     End If
     CompareStringsWithNumbers = CInt(LngResult)
   End Function

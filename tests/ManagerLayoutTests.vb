@@ -163,20 +163,20 @@ Public Class ManagerLayoutTests
 
     <Fact>
     Public Sub RightToLeftMirrorsColumnsAndColumnGroupsInTheFrame()
-        Dim streets = String.Join(";", Enumerable.Range(1, 8).Select(Function(i) "Street " & i & ",100," & i * 20))
+        Dim streets = "Avenue 9,100,180;" & String.Join(";", Enumerable.Range(1, 8).Select(Function(i) "Street " & i & ",100," & i * 20))
         Dim element = Draw(ShortFrame, streets, Setting("DisplayLeftToRight", False, "Listing.ColumnWidth", 1.5, "Grid.ColumnWidth", 1.5), ListingAndGrid)
         Dim placed = Groups(element, "ROWGROUP")
         Assert.Equal(ShortFrame.XMax, Env(placed(0)).XMax, 6)
         Assert.True(Env(placed.Last).XMax < Env(placed(0)).XMin)
-        For Each group In placed.Concat(Groups(element, "TITLEGROUP"))
-            Assert.True(Env(group.Element(1)).XMax <= Env(group.Element(0)).XMin + 0.000001)
+        For Each group In placed.Concat(Groups(element, "TITLEGROUP", "BREAKGROUP"))
+            Assert.Equal(Env(group.Element(0)).XMin, Env(group.Element(1)).XMax, 6)
         Next
     End Sub
 
     <Fact>
     Public Sub WrappingMovesRowsBelowALayoutElementOverlappingTheFrame()
         Dim doc = StartDocument()
-        Dim legend As IElement = New RectangleElement With {.Name = "Legend", .Geometry = Box(0.5, 3.5, 3, 4.5)}
+        Dim legend As IElement = New RectangleElement With {.Name = "Legend", .Geometry = Box(1, 3.5, 3, 4.5)}
         CType(doc.PageLayout, IGraphicsContainer).AddElement(legend, 0)
         Dim element = Draw(Frame, "Main St,100,100;Oak Ave,500,100;Street 2,900,100", Setting("WrapText", True), ListingAndGrid, doc)
         Dim placed = Groups(element, "TITLEGROUP").Concat(Groups(element, "BREAKGROUP", "ROWGROUP")).ToList

@@ -317,6 +317,9 @@ Public Class PropertyPageTests
             Assert.Equal({"Listing", "Page"}, names)
         Next
         Assert.Equal("[NAME]", page.txtExpression.Text)
+        Clicking(page.cmdRemove, Answer("Yes"))
+        Clicking(page.cmdRemove, Answer("Yes"))
+        Assert.Empty(Keys(Stored("ColumnNames")))
     End Sub
 
     <Fact>
@@ -422,6 +425,8 @@ Public Class PropertyPageTests
         move(page.cmdOrderTop, {"Listing", "Grid", "Page"})
         page.lstDisplayOrder.SelectedIndex = 2
         move(page.cmdOrderUp, {"Listing", "Page", "Grid"})
+        page.lstDisplayOrder.SelectedIndex = -1
+        move(page.cmdOrderDown, {"Listing", "Page", "Grid"})
         page.OptDisplayDirectionRtoL.Checked = True
         Assert.False(Stored("DisplayLeftToRight"))
         page.OptDisplayDirectionLtoR.Checked = True
@@ -443,6 +448,8 @@ Public Class PropertyPageTests
         move(page.cmdSortBottom, "Listing=True Page=True Grid=False")
         move(page.cmdSortUp, "Listing=True Grid=False Page=True")
         move(page.cmdSortDown, "Listing=True Page=True Grid=False")
+        page.lstSortOrder.SelectedIndex = -1
+        move(page.cmdSortUp, "Listing=True Page=True Grid=False")
         Assert.Equal({"Listing", "Page"}, page.lstSortOrder.CheckedItems.Cast(Of String))
         Raise(page.chkSortIndex)
         Assert.False(Stored("SortColumns"))

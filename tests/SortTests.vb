@@ -12,7 +12,7 @@ Public Class SortTests
         Dim table As ITable = New Table("Streets", fields)
         For Each name In names
             Dim row As IRow = table.CreateRow()
-            row.Value(table.FindField("NAME")) = name
+            If name IsNot Nothing Then row.Value(table.FindField("NAME")) = name
             row.Store()
         Next
         Dim sort As ITableSort = New TableSort
@@ -25,15 +25,16 @@ Public Class SortTests
         Dim cursor As ICursor = sort.Rows
         Dim r As IRow = cursor.NextRow
         Do Until r Is Nothing
-            result.Add(r.Value(table.FindField("NAME")))
+            result.Add(r.Value(table.FindField("NAME")).ToString)
             r = cursor.NextRow
         Loop
         Return result
     End Function
 
     <Fact>
-    Public Sub NumbersInsideWordsCompareAsNumbersAndWordsIgnoreCase()
+    Public Sub NumbersInsideWordsCompareAsNumbersWordsIgnoreCaseAndNullsComeFirst()
         Assert.Equal({"A2b", "A10b", "b 1", "B 2"}, Sorted("A10b", "B 2", "A2b", "b 1"))
+        Assert.Equal({"", "A2b", "B 2"}, Sorted("B 2", Nothing, "A2b"))
     End Sub
 
 End Class
