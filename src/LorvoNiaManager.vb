@@ -402,27 +402,19 @@ Public Class LorvoNiaManager
                 ' Set a collection of all elements except for the Page Index
                 ' to be used in Wrap Tests when moving each Group element.
                 '=============================================================
-                Dim pElementProperties2 As IElementProperties
                 Dim pElement2 As IElement
-                Dim sIndexCurrentName As String
 
                 pElement2 = CType(IndexElement, IElement)
-                pElementProperties2 = CType(pElement2, IElementProperties)
-                sIndexCurrentName = pElementProperties2.Name
 
                 Dim pGraphicsContainer As IGraphicsContainer
                 pGraphicsContainer = CType(pPageLayout, IGraphicsContainer)
                 pGraphicsContainer.Reset()
 
                 pElement = pGraphicsContainer.Next
-                Dim sWrapCurrentName As String
                 Dim pEnv As IEnvelope
                 Dim pEnv2 As IEnvelope
 
                 Do Until pElement Is Nothing
-
-                    pElementProperties2 = CType(pElement, IElementProperties)
-                    sWrapCurrentName = pElementProperties2.Name
 
                     ' The index frame itself is excluded; every other element is an obstacle,
                     ' whatever its name.
