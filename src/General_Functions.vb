@@ -25,13 +25,11 @@ Module General_Functions
         ' Every failure in this routine is ignored, including AppRef creation outside ArcMap. In
         ' that case no call below has any effect.
         On Error Resume Next
-        Dim myObj As Object
         Dim pArcApplication As IApplication
 
 
         'Access current instance of ArcMap application
-        myObj = CreateObject("esriFramework.AppRef")
-        pArcApplication = myObj
+        pArcApplication = CreateObject("esriFramework.AppRef")
 
         'Show message and activate status bar
         If ClearStatusBar = True Then
@@ -68,14 +66,14 @@ Module General_Functions
     Public Function ImageFromSymbol(ByVal symbol As ESRI.ArcGIS.Display.ISymbol, ByVal width As Integer, ByVal height As Integer) As System.Drawing.Image
 
         Dim bitmap As System.Drawing.Bitmap
-        Dim graphi As System.Drawing.Graphics
+        Dim graphics As System.Drawing.Graphics
 
         bitmap = New System.Drawing.Bitmap(width, height)
 
-        graphi = System.Drawing.Graphics.FromImage(bitmap)
+        graphics = System.Drawing.Graphics.FromImage(bitmap)
 
         'Get the hDC and create a new Transformation and Symbol Geometry
-        Dim hDC As IntPtr = graphi.GetHdc()
+        Dim hDC As IntPtr = graphics.GetHdc()
         Try
             Dim symbolGeometry As ESRI.ArcGIS.Geometry.IGeometry = Nothing
             Dim leftMargin As Integer = 0
@@ -112,8 +110,8 @@ Module General_Functions
         Finally
             ' The Graphics object cannot be used or disposed while its hDC is held, so release it
             ' first.
-            graphi.ReleaseHdc(hDC)
-            graphi.Dispose()
+            graphics.ReleaseHdc(hDC)
+            graphics.Dispose()
         End Try
 
         Return bitmap
@@ -130,13 +128,13 @@ Module General_Functions
         'Form the Symbol Preview Geometry
         Dim pSymGeom As IGeometry = Nothing
         If TypeOf pSymbol Is IMarkerSymbol Then
-            Dim pCollection As IArea = pEnvelope
-            pSymGeom = pCollection.Centroid
+            Dim pArea As IArea = pEnvelope
+            pSymGeom = pArea.Centroid
         ElseIf TypeOf pSymbol Is ILineSymbol Or TypeOf pSymbol Is ITextSymbol Then
-            Dim pCollection As IPolyline = New Polyline
-            pCollection.FromPoint = pEnvelope.LowerLeft
-            pCollection.ToPoint = pEnvelope.LowerRight
-            pSymGeom = pCollection
+            Dim pPolyline As IPolyline = New Polyline
+            pPolyline.FromPoint = pEnvelope.LowerLeft
+            pPolyline.ToPoint = pEnvelope.LowerRight
+            pSymGeom = pPolyline
         Else
             pSymGeom = pEnvelope
         End If
@@ -203,7 +201,7 @@ Module General_Functions
         'Does the GroupElement have Page Index Properties?
         'Updated to use Propertyset structure.
         Dim pElement As IElement
-        Dim sPageIndexProperties As String
+        Dim sSelriNexProperties As String
         Dim pPropertySet As IPropertySet
 
         bHasPIP = False
@@ -214,9 +212,9 @@ Module General_Functions
 
             pElementProperties = pElement
             pPropertySet = pElementProperties.CustomProperty
-            sPageIndexProperties = "SelriNexProperties"
+            sSelriNexProperties = "SelriNexProperties"
             Dim pPropertySet2 As IPropertySet
-            pPropertySet2 = pPropertySet.GetProperty(sPageIndexProperties)
+            pPropertySet2 = pPropertySet.GetProperty(sSelriNexProperties)
 
             ' GetProperty raises an error when the key is missing. Resume Next swallows it and
             ' leaves test as Nothing, which reads as "no page index properties".
@@ -394,7 +392,7 @@ Module General_Functions
         Dim ColumnsProperties As IPropertySet
         Dim ColumnDisplayOrder As IPropertySet
         Dim ColumnSortOrder As IPropertySet
-        Dim sTextForNoListingFound As String
+        Dim sLayerName As String
         Dim sDataFrameName As String
         Dim sCombineDelimeter As String
         Dim lListingSource As Integer
@@ -416,7 +414,7 @@ Module General_Functions
 
         Props = New PropertySet
         sDataFrameName = "<None>"
-        sTextForNoListingFound = "<None>"
+        sLayerName = "<None>"
         lListingSource = 0
         lSelectionOption = 0
         ColumnNames = New PropertySet
@@ -440,7 +438,7 @@ Module General_Functions
         bAllowFrameExpansion = False
 
         Props.SetProperty("DataFrameName", sDataFrameName)
-        Props.SetProperty("LayerName", sTextForNoListingFound)
+        Props.SetProperty("LayerName", sLayerName)
         Props.SetProperty("ListingSource", lListingSource)
         Props.SetProperty("SelectionOption", lSelectionOption)
         Props.SetProperty("ColumnNames", ColumnNames)
@@ -477,14 +475,14 @@ Module General_Functions
     Public Function SetPageIndexProperties(ByRef pGroupElement As IGroupElement, ByRef pProperties As IPropertySet) As Boolean
 
         Dim psFENDEVEXProps As IPropertySet
-        Dim psPIProps As IPropertySet
+        Dim psSelriNexProps As IPropertySet
         Dim pElement As IElement
         Dim pElementProps As IElementProperties
         Dim bSuccess As Boolean
         bSuccess = False
         pElement = pGroupElement
         pElementProps = pElement
-        'Make sure there is a Logic Map Properties
+        'Make sure there is a SelriNex Properties set
         If Not HasSelriNexProperties(pElement) Then
             If IsNothing(pElementProps.CustomProperty) Then
                 psFENDEVEXProps = New PropertySet
@@ -495,16 +493,16 @@ Module General_Functions
             Else
                 psFENDEVEXProps = pElementProps.CustomProperty
             End If
-            psPIProps = New PropertySet
+            psSelriNexProps = New PropertySet
             ' A fresh container is created only on this branch. An existing one is reused so its
             ' other entries survive.
-            psFENDEVEXProps.SetProperty("SelriNexProperties", psPIProps)
+            psFENDEVEXProps.SetProperty("SelriNexProperties", psSelriNexProps)
         Else
             psFENDEVEXProps = pElementProps.CustomProperty
-            psPIProps = psFENDEVEXProps.GetProperty("SelriNexProperties")
+            psSelriNexProps = psFENDEVEXProps.GetProperty("SelriNexProperties")
         End If
         'Set the Page Index Properties
-        psPIProps.SetProperty("PageIndexProperties", pProperties)
+        psSelriNexProps.SetProperty("PageIndexProperties", pProperties)
         bSuccess = True
         SetPageIndexProperties = bSuccess
 
@@ -524,8 +522,8 @@ Module General_Functions
         pElementProps = pElement
         If HasPageIndexProperties(pGroupElement) Then
             psFENDEVEXProps = pElementProps.CustomProperty
-            Dim psPIProps As IPropertySet = psFENDEVEXProps.GetProperty("SelriNexProperties")
-            psPIProps.RemoveProperty("PageIndexProperties")
+            Dim psSelriNexProps As IPropertySet = psFENDEVEXProps.GetProperty("SelriNexProperties")
+            psSelriNexProps.RemoveProperty("PageIndexProperties")
         End If
 
     End Sub
