@@ -7,11 +7,7 @@ Imports ESRI.ArcGIS.Geodatabase
   Implements ITableSortCallBack
 
   Private Function ITableSortCallBack_Compare(ByVal value1 As Object, ByVal value2 As Object, ByVal FieldIndex As Integer, ByVal fieldSortIndex As Integer) As Integer Implements ITableSortCallBack.Compare
-    Dim s1 As Object
-    Dim s2 As Object
-    s1 = value1
-    s2 = value2
-    ITableSortCallBack_Compare = CompareStringsWithNumbers(s1, s2)
+    ITableSortCallBack_Compare = CompareStringsWithNumbers(value1, value2)
   End Function
 
 
@@ -30,15 +26,14 @@ Imports ESRI.ArcGIS.Geodatabase
   End Function
 
   Private Function SeparateNumbers(ByRef Expression As Object) As Object
-    Dim ExpressionLenght As Object
+    Dim ExpressionLength As Object
     Dim i As Object
     Dim n As Object
     Dim LastWasNumber As Boolean
     Dim MyOut As String
-    SeparateNumbers = Expression
-    ExpressionLenght = Len(Expression)
+    ExpressionLength = Len(Expression)
     LastWasNumber = False
-    For n = 1 To ExpressionLenght Step 1
+    For n = 1 To ExpressionLength Step 1
       i = Mid(CStr(Expression), n, 1)
       If IsNumeric(i) Then ' hey, if it's a number...
         If LastWasNumber = False Then ' If the last charactcter is not a number, it means that it's the beggining of the number
@@ -92,7 +87,6 @@ Imports ESRI.ArcGIS.Geodatabase
     Dim value2ItemCount As Object
     Dim k As Object
     Dim LngResult As Object
-    Dim v1, v2 As Object
     Dim SpaceDelimitedV1 As Object
     Dim SpaceDelimitedV2 As Object
     Dim SpaceDelimitedV1Item As Object
@@ -100,10 +94,8 @@ Imports ESRI.ArcGIS.Geodatabase
 
     Dim v1Value As Object
     Dim v2Value As Object
-    v1 = CObj(value1)
-    v2 = CObj(value2)
-    SpaceDelimitedV1 = Split(CStr(If(IsDBNull(v1), "", v1)), " ", -1, CompareMethod.Text)
-    SpaceDelimitedV2 = Split(CStr(If(IsDBNull(v2), "", v2)), " ", -1, CompareMethod.Text)
+    SpaceDelimitedV1 = Split(CStr(If(IsDBNull(value1), "", value1)), " ", -1, CompareMethod.Text)
+    SpaceDelimitedV2 = Split(CStr(If(IsDBNull(value2), "", value2)), " ", -1, CompareMethod.Text)
     value1ItemCount = UBound(SpaceDelimitedV1)
     value2ItemCount = UBound(SpaceDelimitedV2)
     If value1ItemCount > value2ItemCount Then
@@ -125,11 +117,7 @@ Imports ESRI.ArcGIS.Geodatabase
         End If
       ElseIf ContainsNumber(SpaceDelimitedV1Item) And ContainsNumber(SpaceDelimitedV2Item) Then
         'Seperate the number from the rest of the string here
-        Dim V1Value2 As Object
-        Dim V2Value2 As Object
-        V1Value2 = SeparateNumbers(SpaceDelimitedV1Item)
-        V2Value2 = SeparateNumbers(SpaceDelimitedV2Item)
-        LngResult = CompareStringsWithNumbers(V1Value2, V2Value2)
+        LngResult = CompareStringsWithNumbers(SeparateNumbers(SpaceDelimitedV1Item), SeparateNumbers(SpaceDelimitedV2Item))
       Else
         LngResult = StrComp(SpaceDelimitedV1Item, SpaceDelimitedV2Item, CompareMethod.Text)
       End If
