@@ -92,7 +92,6 @@ Partial Public Class PageIndexPropertyPage
         Dim pExpressionTypes As Collection
         Dim pLayer As ESRI.ArcGIS.Carto.IFeatureLayer
         Dim pDisplayTable As ESRI.ArcGIS.Carto.IDisplayTable
-        Dim pFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim pTable As ESRI.ArcGIS.Geodatabase.ITable
         Dim sExpression As String
         ' New collections on every click. The string keys must be unique, because Collection.Add
@@ -119,12 +118,11 @@ Partial Public Class PageIndexPropertyPage
                     ' Assumes m_pIndexLayers is ordered the same as the combo items. SelectedIndex
                     ' addresses the layer list directly.
                     pLayer = m_pIndexLayers.Item(cmbIndexLayer.SelectedIndex)
-                    pFeatureClass = pLayer.FeatureClass
                     ' Assigning the layer to IDisplayTable is an interface cast. The builder gets
                     ' the display table rather than the feature class, so field choices follow the
                     ' layer's table.
                     pDisplayTable = pLayer
-                    pTable = (pDisplayTable.DisplayTable)
+                    pTable = pDisplayTable.DisplayTable
                     sExpression = m_pExpressionBuilder.EditExpression(pTable, txtExpression.Text, pExpressionElements, pExpressionTypes)
                     ' An empty result is taken as a cancel, so the existing expression is kept.
                     If sExpression <> "" Then

@@ -43,7 +43,6 @@ Partial Public Class PageIndexPropertyPage
         cmbAnnotationLayer.SelectedIndex = 0
         cmbLabelLayer.SelectedIndex = 0
 
-        Dim pAppRef As Object
         Dim pApp As ESRI.ArcGIS.Framework.IApplication
 
         Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument
@@ -51,8 +50,7 @@ Partial Public Class PageIndexPropertyPage
 
         ' AppRef returns the running ArcMap application, so the document read here is the one
         ' being edited.
-        pAppRef = CreateObject("esriFramework.AppRef")
-        pApp = pAppRef
+        pApp = CreateObject("esriFramework.AppRef")
 
         pMxDoc = pApp.Document
         pPageLayout = pMxDoc.PageLayout
@@ -124,45 +122,42 @@ Partial Public Class PageIndexPropertyPage
         Dim bFoundLayer As Boolean
         bFoundLayer = False
 
-        Dim i2 As Object
-        Dim i3 As Object
-        Dim i4 As Object
 
         ' Codes: 0 feature layer, 1 annotation, 2 graphics. Any other value checks no option,
         ' leaves every layer combo enabled, and marks the layer invalid.
         Select Case m_lListingSource
             Case 0
                 optListingSourceFeature.Checked = True
-                For i2 = 0 To cmbIndexLayer.Items.Count - 1
+                For i = 0 To cmbIndexLayer.Items.Count - 1
                     Dim sName As String
-                    sName = cmbIndexLayer.Items(i2).ToString
+                    sName = cmbIndexLayer.Items(i).ToString
                     If sName = m_sLayerName Then
                         bFoundLayer = True
                         ' Matching is by display name, so with duplicate names the last match is
                         ' selected.
                         cmbIndexLayer.Text = sName
                     End If
-                Next i2
+                Next i
             Case 1
                 optListingSourceAnno.Checked = True
-                For i3 = 0 To cmbAnnotationLayer.Items.Count - 1
+                For i = 0 To cmbAnnotationLayer.Items.Count - 1
                     Dim sName As String
-                    sName = cmbAnnotationLayer.Items(i3).ToString
+                    sName = cmbAnnotationLayer.Items(i).ToString
                     If sName = m_sLayerName Then
                         bFoundLayer = True
                         cmbAnnotationLayer.Text = sName
                     End If
-                Next i3
+                Next i
             Case 2
                 optListingSourceGraphic.Checked = True
-                For i4 = 0 To cmbLabelLayer.Items.Count - 1
+                For i = 0 To cmbLabelLayer.Items.Count - 1
                     Dim sName As String
-                    sName = cmbLabelLayer.Items(i4).ToString
+                    sName = cmbLabelLayer.Items(i).ToString
                     If sName = m_sLayerName Then
                         bFoundLayer = True
                         cmbLabelLayer.Text = sName
                     End If
-                Next i4
+                Next i
         End Select
 
         m_bValidLayer = bFoundLayer
@@ -220,10 +215,9 @@ Partial Public Class PageIndexPropertyPage
         m_pColumnNames.GetAllProperties(vaKeys, vaNames)
 
         lstListingColumns.Items.Clear()
-        Dim i5 As Object
-        For i5 = 0 To m_pColumnNames.Count - 1
-            lstListingColumns.Items.Add(vaNames(i5))
-        Next i5
+        For i = 0 To m_pColumnNames.Count - 1
+            lstListingColumns.Items.Add(vaNames(i))
+        Next i
 
         If lstListingColumns.Items.Count > 0 Then
             lstListingColumns.SelectedIndex = 0
@@ -238,10 +232,9 @@ Partial Public Class PageIndexPropertyPage
         'refresh column names
         m_pColumnDisplayOrder.GetAllProperties(vaKeys, vaNames)
         lstDisplayOrder.Items.Clear()
-        Dim i6 As Object
-        For i6 = 0 To m_pColumnDisplayOrder.Count - 1
-            lstDisplayOrder.Items.Add(vaKeys(i6))
-        Next i6
+        For i = 0 To m_pColumnDisplayOrder.Count - 1
+            lstDisplayOrder.Items.Add(vaKeys(i))
+        Next i
         If lstDisplayOrder.Items.Count > 0 Then
             lstDisplayOrder.SelectedIndex = 0
         End If
@@ -254,12 +247,11 @@ Partial Public Class PageIndexPropertyPage
         'refresh column names
         m_pColumnSortOrder.GetAllProperties(vaKeys, vaNames)
         lstSortOrder.Items.Clear()
-        Dim i7 As Object
-        For i7 = 0 To m_pColumnSortOrder.Count - 1
-            lstSortOrder.Items.Add(vaKeys(i7))
+        For i = 0 To m_pColumnSortOrder.Count - 1
+            lstSortOrder.Items.Add(vaKeys(i))
             ' Each sort-order value is a Boolean that becomes the item's check state.
-            lstSortOrder.SetItemChecked(i7, m_pColumnSortOrder.GetProperty(vaKeys(i7)))
-        Next i7
+            lstSortOrder.SetItemChecked(i, m_pColumnSortOrder.GetProperty(vaKeys(i)))
+        Next i
         '
         If lstSortOrder.Items.Count > 0 Then
             lstSortOrder.SelectedIndex = 0
@@ -400,7 +392,6 @@ Partial Public Class PageIndexPropertyPage
         lSelectionOption = cmbSelectionOptions.SelectedIndex
 
         pColumnNames = m_pColumnNames
-        pColumnsProperties = New PropertySetClass
 
         Dim pObjectCopy As IObjectCopy
         pObjectCopy = New ESRI.ArcGIS.esriSystem.ObjectCopyClass
@@ -563,14 +554,12 @@ Partial Public Class PageIndexPropertyPage
                     bColumnValid = m_pExpressionBuilder.VerifyExpression(Nothing, sExp)
                 Else
                     Dim pIndexLayer As IFeatureLayer
-                    Dim pIndexFC As IFeatureClass
                     Dim pDistTab As IDisplayTable
                     Dim pIndexTable As ITable
                     ' Combo index 0 is "<None>", so the selected index n is used directly as the
                     ' 1-based Collection index. This only works while both lists hold the layers
                     ' in the same order.
                     pIndexLayer = m_pIndexLayers(cmbIndexLayer.SelectedIndex)
-                    pIndexFC = pIndexLayer.FeatureClass
                     pDistTab = pIndexLayer
                     pIndexTable = pDistTab.DisplayTable
                     bColumnValid = m_pExpressionBuilder.VerifyExpression(pIndexTable, sExp)

@@ -17,14 +17,14 @@ Partial Public Class PageIndexPropertyPage
 
     Private Sub UpdateColumnLists()
         Dim I As Object
-        Dim pColumnNames As Object
-        Dim pColumnOrder As Object
+        Dim vKeys As Object
+        Dim vValues As Object
         ' GetAllProperties returns the names and the values as two parallel arrays. This list
         ' shows the values of m_pColumnNames, which DefineColumns sets equal to the names.
-        Call m_pColumnNames.GetAllProperties(pColumnNames, pColumnOrder)
+        Call m_pColumnNames.GetAllProperties(vKeys, vValues)
         lstListingColumns.Items.Clear()
         For I = 0 To m_pColumnSortOrder.Count - 1
-            Call lstListingColumns.Items.Add(pColumnOrder(I))
+            Call lstListingColumns.Items.Add(vValues(I))
         Next I
         If lstListingColumns.Items.Count > 0 Then
             lstListingColumns.SelectedIndex = 0
@@ -35,21 +35,21 @@ Partial Public Class PageIndexPropertyPage
         Else
             SSTabColumnProps.Enabled = False
         End If
-        Call m_pColumnDisplayOrder.GetAllProperties(pColumnNames, pColumnOrder)
+        Call m_pColumnDisplayOrder.GetAllProperties(vKeys, vValues)
         lstDisplayOrder.Items.Clear()
         For I = 0 To m_pColumnDisplayOrder.Count - 1
-            Call lstDisplayOrder.Items.Add(pColumnNames(I))
+            Call lstDisplayOrder.Items.Add(vKeys(I))
         Next
         If lstDisplayOrder.Items.Count > 0 Then
             lstDisplayOrder.SelectedIndex = 0
         End If
         'sort order
-        Call m_pColumnSortOrder.GetAllProperties(pColumnNames, pColumnOrder)
+        Call m_pColumnSortOrder.GetAllProperties(vKeys, vValues)
         lstSortOrder.Items.Clear()
         For I = 0 To m_pColumnSortOrder.Count - 1
-            Call lstSortOrder.Items.Add(pColumnNames(I))
+            Call lstSortOrder.Items.Add(vKeys(I))
             ' Each sort entry's stored value is a Boolean that drives its check box.
-            Call lstSortOrder.SetItemChecked(I, m_pColumnSortOrder.GetProperty(pColumnNames(I)))
+            Call lstSortOrder.SetItemChecked(I, m_pColumnSortOrder.GetProperty(vKeys(I)))
         Next
         If lstSortOrder.Items.Count > 0 Then
             lstSortOrder.SelectedIndex = 0
@@ -89,7 +89,7 @@ Partial Public Class PageIndexPropertyPage
         For I = 0 To pCompLayer.Count - 1
             If pCompLayer.Layer(I).Valid Then
                 If TypeOf pCompLayer.Layer(I) Is ICompositeLayer Then
-                    Call GetCompositeLayerLayers(CType(pCompLayer.Layer(I), ICompositeLayer))
+                    Call GetCompositeLayerLayers(pCompLayer.Layer(I))
                 Else
                     Call AddLayerToLists(pCompLayer.Layer(I))
                 End If
@@ -186,7 +186,7 @@ Partial Public Class PageIndexPropertyPage
         Do While Not (pElement Is Nothing)
             If TypeOf pElement Is IMapFrame Then
                 pMapFrame = pElement
-                Call m_pDataFrames.Add((pMapFrame))
+                Call m_pDataFrames.Add(pMapFrame)
             ElseIf TypeOf pElement Is IEnumElement Then
                 pEnumElement = pElement
                 pEnumElement.Reset()
@@ -194,7 +194,7 @@ Partial Public Class PageIndexPropertyPage
                 Do While Not (pBaseElement Is Nothing)
                     If TypeOf pBaseElement Is IMapFrame Then
                         pMapFrame = pBaseElement
-                        Call m_pDataFrames.Add((pMapFrame))
+                        Call m_pDataFrames.Add(pMapFrame)
                     End If
                     pBaseElement = pEnumElement.Next
                 Loop
@@ -204,7 +204,7 @@ Partial Public Class PageIndexPropertyPage
                     pBaseElement = pGroupElement.Element(I)
                     If TypeOf pBaseElement Is IMapFrame Then
                         pMapFrame = pBaseElement
-                        Call m_pDataFrames.Add((pMapFrame))
+                        Call m_pDataFrames.Add(pMapFrame)
                     End If
                 Next
             End If
@@ -216,11 +216,11 @@ Partial Public Class PageIndexPropertyPage
     ''' built-in defaults are used; otherwise the values come from the current page controls. This
     ''' branch relies on every m_pTmp symbol being set whenever m_pTmpColumnFontSymbol is set.
     ''' </summary>
-    Private Function MakeColumnProperties(ByVal Name_Renamed As String, ByVal Expression As String, ByVal Break As Boolean) As IPropertySet
+    Private Function MakeColumnProperties(ByVal ColumnName As String, ByVal Expression As String, ByVal Break As Boolean) As IPropertySet
         '*********************************************************************
         'Purpose: Creates a set of properties to describe a column
         '
-        'Inputs:    Name_Renamed - Name_Renamed of column
+        'Inputs:    ColumnName - name of column
         '           Expression - Expression for column
         '
         'Returns: a property set of description properties
@@ -248,11 +248,8 @@ Partial Public Class PageIndexPropertyPage
         Dim pColumnSymbol As ITextSymbol
         Dim pColorBk As IColor
         Dim pIFont As stdole.IFontDisp
-        Dim pBaseSymbol As ISymbol
         Dim pPropSet As IPropertySet
         Dim pBackgroundFill As IFillSymbol
-        Dim pTmpExpression As String
-        pIFont = New stdole.StdFont
 
         ' Built-in defaults are black 10 pt Helvetica for the column text and a white column
         ' background. The alternate rows and the title background are light gray, RGB 225, the
@@ -260,7 +257,6 @@ Partial Public Class PageIndexPropertyPage
         If m_pTmpColumnFontSymbol Is Nothing Then
             'set default properties
             'column
-            pTmpExpression = Expression
             pIFont = New stdole.StdFont
             pIFont.Size = 10
             pIFont.Name = "Helvetica"
@@ -319,7 +315,7 @@ Partial Public Class PageIndexPropertyPage
             pBreakFontSymbol = pColumnSymbol
 
             'title group
-            sTitle = Name_Renamed
+            sTitle = ColumnName
             bShowTitle = True
             pIFont = New stdole.StdFont
             pIFont.Size = 12
@@ -344,7 +340,6 @@ Partial Public Class PageIndexPropertyPage
             'use current default
             'column
             'use column properties not set columns header
-            pTmpExpression = Expression
             ' Each symbol is cloned so the column owns its own copy and later edits to the shared
             ' m_pTmp symbols do not change columns already built.
             pClone = m_pTmpColumnFontSymbol
@@ -390,7 +385,7 @@ Partial Public Class PageIndexPropertyPage
             pBreakFontSymbol = pClone.Clone
 
             'title
-            sTitle = Name_Renamed
+            sTitle = ColumnName
             bShowTitle = True
             pClone = m_pTmpTitleFontSymbol
             pTitleFontSymbol = pClone.Clone
@@ -400,7 +395,7 @@ Partial Public Class PageIndexPropertyPage
         End If
 
         pPropSet = New PropertySet
-        pPropSet.SetProperty("Expression", pTmpExpression)
+        pPropSet.SetProperty("Expression", Expression)
         pPropSet.SetProperty("ColumnFontSymbol", pColumnFontSymbol)
         pPropSet.SetProperty("ColorBackground", bColumnBackground)
         pPropSet.SetProperty("BackgroundSymbol", pBackgroundSymbol)
@@ -437,7 +432,6 @@ Partial Public Class PageIndexPropertyPage
         'Returns:   filename
         '****************************************************
         Dim sDelim As String
-        Dim I As Short
         Dim sName As String
         Dim sSplit() As String
 

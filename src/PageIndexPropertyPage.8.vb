@@ -34,10 +34,10 @@ Partial Public Class PageIndexPropertyPage
         Dim Column As String = lstListingColumns.Text 'column name
         'this function load all property values from Page Index Property pMSet into local variables
         Dim pPSet As IPropertySet = m_pColumnsProperties.GetProperty(Column) 'get the pSet for this column from the columns property pMSet
-        Dim Expression As String, ColBackground As Boolean, AltBackground As Boolean, AddStartBreak As Boolean, ColWidth As Double
+        Dim Expression As String, ColBackground As Boolean, AltBackground As Boolean, ColWidth As Double
         Dim TopMargin As Double, BottomMargin As Double, LeftMargin As Double, RightMargin As Double
         Dim Alignment As String, BreakColumn As Boolean, BreakHeading As Boolean, MissingHeading As Boolean
-        Dim BreakSpacing As Double, BreakFont As ISymbol, Title As String, ShowTitle As Boolean, FontSymbol As ISymbol
+        Dim BreakSpacing As Double, BreakFont As ISymbol, Title As String, ShowTitle As Boolean
         Dim BackgroundSymbol As ISymbol, AlternateBackgroundSymbol As ISymbol, ColumnFontSymbol As ISymbol
         Dim TitleBackgroundSymbol As ISymbol, TitleFontSymbol As ISymbol, TitleAlignment As String
         Dim pIClone As IClone
@@ -145,10 +145,10 @@ Partial Public Class PageIndexPropertyPage
 
         'this function saves all local variable property values into Page Index Property pMSet
 
-        Dim Expression As String, ColBackground As Boolean, AltBackground As Boolean, AddStartBreak As Boolean, ColWidth As Double
+        Dim Expression As String, ColBackground As Boolean, AltBackground As Boolean, ColWidth As Double
         Dim TopMargin As Double, BottomMargin As Double, LeftMargin As Double, RightMargin As Double
         Dim Alignment As String, BreakColumn As Boolean, BreakHeading As Boolean, MissingHeading As Boolean
-        Dim BreakSpacing As Double, BreakFont As ISymbol, Title As String, ShowTitle As Boolean, FontSymbol As ISymbol
+        Dim BreakSpacing As Double, BreakFont As ISymbol, Title As String, ShowTitle As Boolean
         Dim BackgroundSymbol As ISymbol, AlternateBackgroundSymbol As ISymbol, ColumnFontSymbol As ISymbol
         Dim TitleBackgroundSymbol As ISymbol, TitleFontSymbol As ISymbol, TitleAlignment As String
         Dim pIClone As IClone, pTmpPropertySet As IPropertySet
@@ -239,12 +239,12 @@ Partial Public Class PageIndexPropertyPage
 
     End Sub
     ''' <summary>
-    ''' Moves the selected display-order entry one step or to an end. Move_Renamed is "Up", "Down",
+    ''' Moves the selected display-order entry one step or to an end. sDirection is "Up", "Down",
     ''' "Top" or "Bottom"; any other value leaves the list as it is but still rebuilds
     ''' m_pColumnDisplayOrder and saves. An empty list or one with no entry selected exits
     ''' without saving anything.
     ''' </summary>
-    Private Sub RearrangeColumnOrder(ByRef Move_Renamed As String)
+    Private Sub RearrangeColumnOrder(ByRef sDirection As String)
 
         'this function rearranges the listbox list
 
@@ -258,23 +258,23 @@ Partial Public Class PageIndexPropertyPage
         iTotalItems = lstDisplayOrder.Items.Count
 
         ' Moving an item already at the top up, or to the top, does nothing.
-        If Move_Renamed = "Up" Then
+        If sDirection = "Up" Then
             If iIndex > 0 Then
                 lstDisplayOrder.Items.RemoveAt(iIndex)
                 lstDisplayOrder.Items.Insert(iIndex - 1, sItemToMove)
             End If
-        ElseIf Move_Renamed = "Down" Then
+        ElseIf sDirection = "Down" Then
             ' Moving the last item down, or to the bottom, does nothing.
             If iIndex < iTotalItems - 1 Then
                 lstDisplayOrder.Items.RemoveAt(iIndex)
                 lstDisplayOrder.Items.Insert(iIndex + 1, sItemToMove)
             End If
-        ElseIf Move_Renamed = "Top" Then
+        ElseIf sDirection = "Top" Then
             If iIndex > 0 Then
                 lstDisplayOrder.Items.RemoveAt(iIndex)
                 lstDisplayOrder.Items.Insert(0, sItemToMove)
             End If
-        ElseIf Move_Renamed = "Bottom" Then
+        ElseIf sDirection = "Bottom" Then
             If iIndex < iTotalItems - 1 Then
                 lstDisplayOrder.Items.RemoveAt(iIndex)
                 ' After RemoveAt the list holds iTotalItems - 1 items, so inserting at iTotalItems
@@ -290,7 +290,7 @@ Partial Public Class PageIndexPropertyPage
 
         m_pColumnDisplayOrder = New PropertySet
         For i = 0 To lstDisplayOrder.Items.Count - 1
-            m_pColumnDisplayOrder.SetProperty(lstDisplayOrder.Items(CInt(i)).ToString, lstDisplayOrder.Items(CInt(i)).ToString)
+            m_pColumnDisplayOrder.SetProperty(lstDisplayOrder.Items(i).ToString, lstDisplayOrder.Items(i).ToString)
         Next
 
         UpdateProperties()
@@ -302,7 +302,7 @@ Partial Public Class PageIndexPropertyPage
     ''' Same moves as RearrangeColumnOrder for the sort list, with each item's checked state kept
     ''' with it.
     ''' </summary>
-    Private Sub RearrangeSortOrder(ByRef Move_Renamed As String)
+    Private Sub RearrangeSortOrder(ByRef sDirection As String)
 
         'this function rearranges the listbox list
 
@@ -318,26 +318,26 @@ Partial Public Class PageIndexPropertyPage
         ' and the sort direction flag would be lost.
         bCheckValue = lstSortOrder.GetItemChecked(iIndex)
 
-        If Move_Renamed = "Up" Then
+        If sDirection = "Up" Then
             If iIndex > 0 Then
                 lstSortOrder.Items.RemoveAt(iIndex)
                 lstSortOrder.Items.Insert(iIndex - 1, sItemToMove)
                 ' Restores the saved check state at the item's new position.
                 lstSortOrder.SetItemChecked(iIndex - 1, bCheckValue)
             End If
-        ElseIf Move_Renamed = "Down" Then
+        ElseIf sDirection = "Down" Then
             If iIndex < iTotalItems - 1 Then
                 lstSortOrder.Items.RemoveAt(iIndex)
                 lstSortOrder.Items.Insert(iIndex + 1, sItemToMove)
                 lstSortOrder.SetItemChecked(iIndex + 1, bCheckValue)
             End If
-        ElseIf Move_Renamed = "Top" Then
+        ElseIf sDirection = "Top" Then
             If iIndex > 0 Then
                 lstSortOrder.Items.RemoveAt(iIndex)
                 lstSortOrder.Items.Insert(0, sItemToMove)
                 lstSortOrder.SetItemChecked(0, bCheckValue)
             End If
-        ElseIf Move_Renamed = "Bottom" Then
+        ElseIf sDirection = "Bottom" Then
             If iIndex < iTotalItems - 1 Then
                 lstSortOrder.Items.RemoveAt(iIndex)
                 lstSortOrder.Items.Insert(iTotalItems - 1, sItemToMove)
@@ -350,7 +350,7 @@ Partial Public Class PageIndexPropertyPage
 
         m_pColumnSortOrder = New PropertySet
         For i = 0 To lstSortOrder.Items.Count - 1
-            m_pColumnSortOrder.SetProperty(lstSortOrder.Items(CInt(i)).ToString, lstSortOrder.GetItemChecked(CInt(i)))
+            m_pColumnSortOrder.SetProperty(lstSortOrder.Items(i).ToString, lstSortOrder.GetItemChecked(i))
         Next
 
         UpdateProperties()
@@ -477,17 +477,14 @@ Partial Public Class PageIndexPropertyPage
 
 
     Private Sub cmbDataFrame_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbDataFrame.SelectedIndexChanged
-        Dim i1 As Integer
-        Dim sTmp As String
+        Dim i As Integer
         Dim j As Integer
         Dim bFoundLayer As Boolean
         Dim pLayer As ILayer
-        Dim pLayer2 As ICompositeLayer
-        Dim pLayer3 As ILayer
         Dim pGraphicsLayer As ICompositeGraphicsLayer
         Dim pCompositeLayer As ICompositeLayer
         Dim pMap As IMap
-        Dim pTmpStr As String, i2 As Integer
+        Dim sName As String
 
 
         If m_bInitializing Then Exit Sub
@@ -521,7 +518,7 @@ Partial Public Class PageIndexPropertyPage
                 If TypeOf m_pDataFrame.Map.Layer(j) Is IFeatureLayer Then
                     AddLayerToLists(m_pDataFrame.Map.Layer(j))
                 ElseIf TypeOf m_pDataFrame.Map.Layer(j) Is ICompositeLayer Then
-                    Call GetCompositeLayerLayers(CType(m_pDataFrame.Map.Layer(j), ICompositeLayer))
+                    Call GetCompositeLayerLayers(m_pDataFrame.Map.Layer(j))
                 Else
                     AddLayerToLists(m_pDataFrame.Map.Layer(j))
                 End If
@@ -535,11 +532,11 @@ Partial Public Class PageIndexPropertyPage
             ' The basic graphics layer is read as a composite layer so that each of its sublayers
             ' can be listed by name as a label-layer choice.
             pGraphicsLayer = pMap.BasicGraphicsLayer
-            pLayer2 = pGraphicsLayer
-            For i1 = 0 To pLayer2.Count - 1
-                pLayer3 = pLayer2.Layer(i1)
-                cmbLabelLayer.Items.Add(pLayer3.Name)
-            Next i1
+            pCompositeLayer = pGraphicsLayer
+            For i = 0 To pCompositeLayer.Count - 1
+                pLayer = pCompositeLayer.Layer(i)
+                cmbLabelLayer.Items.Add(pLayer.Name)
+            Next i
 
             bFoundLayer = False
             If m_sLayerName <> "<None>" Then
@@ -548,31 +545,31 @@ Partial Public Class PageIndexPropertyPage
                 ' layer invalid.
                 Select Case m_lListingSource
                     Case 0
-                        For i2 = 0 To cmbIndexLayer.Items.Count - 1
-                            pTmpStr = cmbIndexLayer.Items.Item(i2).ToString
-                            If pTmpStr = m_sLayerName Then
+                        For i = 0 To cmbIndexLayer.Items.Count - 1
+                            sName = cmbIndexLayer.Items.Item(i).ToString
+                            If sName = m_sLayerName Then
                                 bFoundLayer = True
                                 ' Reselects the earlier layer when the new frame holds a layer of
                                 ' the same name.
-                                cmbIndexLayer.Text = pTmpStr
+                                cmbIndexLayer.Text = sName
                             End If
-                        Next i2
+                        Next i
                     Case 1
-                        For i2 = 0 To cmbAnnotationLayer.Items.Count - 1
-                            pTmpStr = cmbAnnotationLayer.Items.Item(i2).ToString
-                            If pTmpStr = m_sLayerName Then
+                        For i = 0 To cmbAnnotationLayer.Items.Count - 1
+                            sName = cmbAnnotationLayer.Items.Item(i).ToString
+                            If sName = m_sLayerName Then
                                 bFoundLayer = True
-                                cmbAnnotationLayer.Text = pTmpStr
+                                cmbAnnotationLayer.Text = sName
                             End If
-                        Next i2
+                        Next i
                     Case 2
-                        For i2 = 0 To cmbLabelLayer.Items.Count - 1
-                            pTmpStr = cmbLabelLayer.Items.Item(i2).ToString
-                            If pTmpStr = m_sLayerName Then
+                        For i = 0 To cmbLabelLayer.Items.Count - 1
+                            sName = cmbLabelLayer.Items.Item(i).ToString
+                            If sName = m_sLayerName Then
                                 bFoundLayer = True
-                                cmbLabelLayer.Text = pTmpStr
+                                cmbLabelLayer.Text = sName
                             End If
-                        Next i2
+                        Next i
                 End Select
                 ' The layer stays valid only if its name was found in the new frame, so switching
                 ' to a frame without that layer disables the second tab.
@@ -600,7 +597,6 @@ Partial Public Class PageIndexPropertyPage
         m_sLayerName = cmbIndexLayer.Text
         If cmbIndexLayer.Text <> "<None>" Then
             m_bValidLayer = True
-            m_sLayerName = cmbIndexLayer.Text
             If lstListingColumns.Items.Count > 0 Then
                 CheckColumnExpressions(True)
             Else

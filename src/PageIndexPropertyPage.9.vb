@@ -131,7 +131,7 @@ Partial Public Class PageIndexPropertyPage
 
         'Get a symbol selector object
         pSymSelector = New ESRI.ArcGIS.DisplayUI.SymbolSelector
-        If pSymSelector.AddSymbol(CType(m_pTmpBreakFontSymbol, ESRI.ArcGIS.Display.ISymbol)) Then
+        If pSymSelector.AddSymbol(m_pTmpBreakFontSymbol) Then
 
             If pSymSelector.SelectSymbol(Me.Handle.ToInt32) Then
 
@@ -145,7 +145,7 @@ Partial Public Class PageIndexPropertyPage
 
                 'Update the displayed symbol
 
-                picBreakFont.Image = General_Functions.ImageFromSymbol(CType(m_pTmpBreakFontSymbol, ESRI.ArcGIS.Display.ISymbol), picBreakFont.ClientRectangle.Width, picBreakFont.ClientRectangle.Height)
+                picBreakFont.Image = General_Functions.ImageFromSymbol(m_pTmpBreakFontSymbol, picBreakFont.ClientRectangle.Width, picBreakFont.ClientRectangle.Height)
 
                 UpdateColumnProperties()
 
@@ -198,7 +198,7 @@ Partial Public Class PageIndexPropertyPage
         'get a symbol selector object
 
         pSymSelector = New ESRI.ArcGIS.DisplayUI.SymbolSelector
-        If pSymSelector.AddSymbol(CType(m_pTmpColumnFontSymbol, ESRI.ArcGIS.Display.ISymbol)) Then
+        If pSymSelector.AddSymbol(m_pTmpColumnFontSymbol) Then
 
             If pSymSelector.SelectSymbol(Me.Handle.ToInt32) Then
 
@@ -209,7 +209,7 @@ Partial Public Class PageIndexPropertyPage
                 m_pTmpColumnFontSymbol.Text = m_pTmpColumnFontSymbol.Font.Name & " " & Str(m_pTmpColumnFontSymbol.Size)
 
                 'update the displayed symbol
-                picColumnFont.Image = General_Functions.ImageFromSymbol(CType(m_pTmpColumnFontSymbol, ESRI.ArcGIS.Display.ISymbol), picColumnFont.ClientRectangle.Width, picColumnFont.ClientRectangle.Height)
+                picColumnFont.Image = General_Functions.ImageFromSymbol(m_pTmpColumnFontSymbol, picColumnFont.ClientRectangle.Width, picColumnFont.ClientRectangle.Height)
 
                 Call UpdateColumnProperties()
 
@@ -341,7 +341,7 @@ Partial Public Class PageIndexPropertyPage
         End If
         'Get a symbol selector object
         pSymSelector = New ESRI.ArcGIS.DisplayUI.SymbolSelector
-        If pSymSelector.AddSymbol(CType(m_pTmpTitleFontSymbol, ESRI.ArcGIS.Display.ISymbol)) Then
+        If pSymSelector.AddSymbol(m_pTmpTitleFontSymbol) Then
 
             If pSymSelector.SelectSymbol(Me.Handle.ToInt32) Then
 
@@ -352,7 +352,7 @@ Partial Public Class PageIndexPropertyPage
                 m_pTmpTitleFontSymbol.Text = m_pTmpTitleFontSymbol.Font.Name & " " & Str(m_pTmpTitleFontSymbol.Size)
 
                 'update the displayed symbol
-                picTitleFont.Image = General_Functions.ImageFromSymbol(CType(m_pTmpTitleFontSymbol, ESRI.ArcGIS.Display.ISymbol), picTitleFont.ClientRectangle.Width, picTitleFont.ClientRectangle.Height)
+                picTitleFont.Image = General_Functions.ImageFromSymbol(m_pTmpTitleFontSymbol, picTitleFont.ClientRectangle.Width, picTitleFont.ClientRectangle.Height)
 
                 Call UpdateColumnProperties()
 
@@ -370,7 +370,7 @@ Partial Public Class PageIndexPropertyPage
 
         ' On the first selection there is no earlier column to save into, so the save is
         ' skipped.
-        If m_sLastColumnName = "" = False Then
+        If m_sLastColumnName <> "" Then
 
             Call UpdateColumnProperties()
             Call CheckColumnExpressions(False)
