@@ -126,7 +126,7 @@ Partial Public Class PageIndexPropertyPage
         ' Codes: 0 feature layer, 1 annotation, 2 graphics. Any other value checks no option,
         ' leaves every layer combo enabled, and marks the layer invalid.
         Select Case m_lListingSource
-            Case 0
+            Case enumListingSource.Layer
                 optListingSourceFeature.Checked = True
                 For i = 0 To cmbIndexLayer.Items.Count - 1
                     Dim sName As String
@@ -138,7 +138,7 @@ Partial Public Class PageIndexPropertyPage
                         cmbIndexLayer.Text = sName
                     End If
                 Next i
-            Case 1
+            Case enumListingSource.Annotation
                 optListingSourceAnno.Checked = True
                 For i = 0 To cmbAnnotationLayer.Items.Count - 1
                     Dim sName As String
@@ -148,7 +148,7 @@ Partial Public Class PageIndexPropertyPage
                         cmbAnnotationLayer.Text = sName
                     End If
                 Next i
-            Case 2
+            Case enumListingSource.Graphics
                 optListingSourceGraphic.Checked = True
                 For i = 0 To cmbLabelLayer.Items.Count - 1
                     Dim sName As String
@@ -368,11 +368,11 @@ Partial Public Class PageIndexPropertyPage
         sLayerName = m_sLayerName
 
         If optListingSourceFeature.Checked = True Then
-            lListingSource = 0
+            lListingSource = enumListingSource.Layer
         ElseIf optListingSourceAnno.Checked = True Then
-            lListingSource = 1
+            lListingSource = enumListingSource.Annotation
         ElseIf optListingSourceGraphic.Checked = True Then
-            lListingSource = 2
+            lListingSource = enumListingSource.Graphics
         End If
 
         Dim sSelection As String
@@ -546,7 +546,7 @@ Partial Public Class PageIndexPropertyPage
 
             ' Only feature layers supply a table. Annotation and graphics sources have no fields,
             ' so expressions are checked against Nothing.
-            If m_lListingSource = 0 Then
+            If m_lListingSource = enumListingSource.Layer Then
                 'It's a Feature Layer...get its fields
                 If cmbIndexLayer.Text = "<None>" Then
                     'No Feature Layer selected...

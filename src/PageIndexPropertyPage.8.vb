@@ -544,7 +544,7 @@ Partial Public Class PageIndexPropertyPage
                 ' annotation layers, 2 label layers. Any other value finds nothing and leaves the
                 ' layer invalid.
                 Select Case m_lListingSource
-                    Case 0
+                    Case enumListingSource.Layer
                         For i = 0 To cmbIndexLayer.Items.Count - 1
                             sName = cmbIndexLayer.Items.Item(i).ToString
                             If sName = m_sLayerName Then
@@ -554,7 +554,7 @@ Partial Public Class PageIndexPropertyPage
                                 cmbIndexLayer.Text = sName
                             End If
                         Next i
-                    Case 1
+                    Case enumListingSource.Annotation
                         For i = 0 To cmbAnnotationLayer.Items.Count - 1
                             sName = cmbAnnotationLayer.Items.Item(i).ToString
                             If sName = m_sLayerName Then
@@ -562,7 +562,7 @@ Partial Public Class PageIndexPropertyPage
                                 cmbAnnotationLayer.Text = sName
                             End If
                         Next i
-                    Case 2
+                    Case enumListingSource.Graphics
                         For i = 0 To cmbLabelLayer.Items.Count - 1
                             sName = cmbLabelLayer.Items.Item(i).ToString
                             If sName = m_sLayerName Then

@@ -778,7 +778,7 @@ Partial Public Class PageIndexPropertyPage
             cmbLabelLayer.Enabled = False
             ' The listing source is stored as a number: 0 is the feature layer, 1 is the
             ' annotation layer and 2 is the graphic label layer.
-            m_lListingSource = 0
+            m_lListingSource = enumListingSource.Layer
         ElseIf optListingSourceAnno.Checked = True Then
             m_sLayerName = cmbAnnotationLayer.Text
             If Not cmbAnnotationLayer.Text = "<None>" Then
@@ -789,7 +789,7 @@ Partial Public Class PageIndexPropertyPage
             cmbIndexLayer.Enabled = False
             cmbAnnotationLayer.Enabled = True
             cmbLabelLayer.Enabled = False
-            m_lListingSource = 1
+            m_lListingSource = enumListingSource.Annotation
         ElseIf optListingSourceGraphic.Checked = True Then
             m_sLayerName = cmbLabelLayer.Text
             If Not cmbLabelLayer.Text = "<None>" Then
@@ -800,7 +800,7 @@ Partial Public Class PageIndexPropertyPage
             cmbIndexLayer.Enabled = False
             cmbAnnotationLayer.Enabled = False
             cmbLabelLayer.Enabled = True
-            m_lListingSource = 2
+            m_lListingSource = enumListingSource.Graphics
         End If
 
         ' The second tab stays disabled unless both the data frame and the chosen layer are
@@ -842,7 +842,7 @@ Partial Public Class PageIndexPropertyPage
             cmbIndexLayer.Enabled = True
             cmbAnnotationLayer.Enabled = False
             cmbLabelLayer.Enabled = False
-            m_lListingSource = 0
+            m_lListingSource = enumListingSource.Layer
 
         ElseIf optListingSourceAnno.Checked = True Then
 
@@ -857,7 +857,7 @@ Partial Public Class PageIndexPropertyPage
             cmbIndexLayer.Enabled = False
             cmbAnnotationLayer.Enabled = True
             cmbLabelLayer.Enabled = False
-            m_lListingSource = 1
+            m_lListingSource = enumListingSource.Annotation
 
         ElseIf optListingSourceGraphic.Checked = True Then
 
@@ -871,7 +871,7 @@ Partial Public Class PageIndexPropertyPage
             cmbIndexLayer.Enabled = False
             cmbAnnotationLayer.Enabled = False
             cmbLabelLayer.Enabled = True
-            m_lListingSource = 2
+            m_lListingSource = enumListingSource.Graphics
 
         End If
 
