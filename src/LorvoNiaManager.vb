@@ -276,12 +276,10 @@ Public Class LorvoNiaManager
     Public Sub SetIndexElement(ByRef IndexElement As IGroupElement)
 
         Try
-            Dim oAppRef As Object
             Dim oApp As IApplication
             Dim pPropertySet As IPropertySet
 
-            oAppRef = CreateObject("esriFramework.AppRef")
-            oApp = oAppRef
+            oApp = CreateObject("esriFramework.AppRef")
 
             Dim pMxDoc As IMxDocument
             Dim pPageLayout As IPageLayout
@@ -422,7 +420,6 @@ Public Class LorvoNiaManager
                         'is a index element
                     Else
                         pEnv = New Envelope
-                        pEnv2 = New Envelope
                         pElement.QueryBounds(pDisplay, pEnv)
                         pEnv2 = pEnv.Envelope
                         ' Obstacles are the other layout elements' bounds, grown by 0.1 page units
@@ -599,7 +596,6 @@ Public Class LorvoNiaManager
         Dim dProjEndFrame As Object
         Dim a As Object
         Dim lColStep As Object
-        Dim dFrameCurrentHeight As Object
         Dim lStep As Integer
         Dim lStep2 As Integer
 
@@ -640,10 +636,8 @@ Public Class LorvoNiaManager
         Dim sFieldName As String
         Dim sStartSorting As String
 
-        Dim pReference As Object
         Dim pApp As IApplication
-        pReference = CreateObject("esriFramework.AppRef")
-        pApp = CType(pReference, IApplication)
+        pApp = CreateObject("esriFramework.AppRef")
         Dim pMxDoc As IMxDocument
         Dim pActiveView As IActiveView
         Dim pDisplay As IDisplay
@@ -915,7 +909,6 @@ Public Class LorvoNiaManager
             End If
         Next a
 
-        dFrameCurrentHeight = 0
         lColStep = 0
         dProjSection = 0
         dColWidth = 0
@@ -1423,7 +1416,6 @@ Public Class LorvoNiaManager
         Dim pDisplayTable As IDisplayTable
         Dim pElement As IElement
         Dim pElementProperties As IElementProperties
-        Dim pFeatureClass As IFeatureClass
         Dim pFeatureLayer As IFeatureLayer
         Dim pIndexTable As ITable
         Dim pLayer2 As ILayer
@@ -1434,8 +1426,6 @@ Public Class LorvoNiaManager
         Dim pMapSeriesManager As FENDEVEXMapSeriesManager
         Dim pMxDocument As IMxDocument
         Dim pPageIndexProperties As IPropertySet
-        Dim pPageLayout As IPageLayout
-        Dim pObject As Object
         Dim pApp As IApplication
         Dim pIndexGrid As IIndexGrid
         Dim pAnnoLayer As ILayer
@@ -1455,11 +1445,9 @@ Public Class LorvoNiaManager
         '=========================
         ' Variable initialization
         '=========================
-        pObject = CreateObject("esriFramework.AppRef")
-        pApp = CType(pObject, IApplication)
+        pApp = CreateObject("esriFramework.AppRef")
 
         pMxDocument = pApp.Document
-        pPageLayout = pMxDocument.PageLayout
 
         '=========================
         ' Initialze Page Index Properties to Public Variables.
@@ -1484,7 +1472,6 @@ Public Class LorvoNiaManager
         Dim bValidColumns As Boolean
         Dim bValidSizing As Boolean
         Dim bCanDrawMapFrame As Boolean
-        Dim bAnnoLayerConnection As Boolean
         Dim bDataFrameHasGrid As Boolean
         Dim bValidMapSeriesFrame As Boolean
         Dim bGridFound As Boolean
@@ -1498,7 +1485,6 @@ Public Class LorvoNiaManager
         'Can Connect to a live updating Layer
         bValidColumns = False
         bValidSizing = False
-        bAnnoLayerConnection = False
         bValid = False
 
         '=========================
@@ -1577,7 +1563,6 @@ Public Class LorvoNiaManager
                     If TypeOf pLayer2 Is IFeatureLayer Then
                         bLayerFound = True
                         pFeatureLayer = CType(pLayer2, IFeatureLayer)
-                        pFeatureClass = pFeatureLayer.FeatureClass
                         pDisplayTable = CType(pFeatureLayer, IDisplayTable)
                         pIndexTable = pDisplayTable.DisplayTable
                     End If
@@ -1905,7 +1890,7 @@ FinishOff:
         End Select
 
         'symbol has to be set prior to calling SplitText Method.
-        pTextElement.Symbol = CType(pMainFontSymbol, ITextSymbol)
+        pTextElement.Symbol = pMainFontSymbol
 
         ' A break without heading gets a single space, giving the row one line of height but no
         ' letter.
@@ -2009,7 +1994,7 @@ FinishOff:
         Dim dblWidthTmp As Double, dblHeightTmp As Double
         ' The width and height are measured on the display's device context between StartDrawing
         ' and FinishDrawing.
-        pTextElement.Symbol.GetTextSize(Display.hDC, CType(Display.DisplayTransformation, ITransformation), pTextElement.Text, dblWidthTmp, dblHeightTmp)
+        pTextElement.Symbol.GetTextSize(Display.hDC, Display.DisplayTransformation, pTextElement.Text, dblWidthTmp, dblHeightTmp)
         'Finish drawing.
         Display.FinishDrawing()
 
@@ -2060,7 +2045,6 @@ FinishOff:
         Dim dValue As Double
         Dim dHeight As Double
         Dim vCurrentPosition As Object
-        Dim pCurrentElement As IElement
         Dim vLastPosition As Object
         Dim pSimpleTextSymbol As ISimpleTextSymbol
         Dim pTextDrawSupport As ITextDrawSupport
@@ -2072,7 +2056,6 @@ FinishOff:
         Dim sCurrentElement As String
         Dim sLabelString As String
         Dim vStrippedText As String
-        Dim sFormattedString As String
         Dim sNewString As String
         Dim lPtBefore As Object
         Dim vWordLength As Object
@@ -2118,9 +2101,8 @@ FinishOff:
             bHasTag = False
         End If
 
-        sFormattedString = sExpression
 
-        pTextElement.Symbol = CType(pSimpleTextSymbol, ITextSymbol)
+        pTextElement.Symbol = pSimpleTextSymbol
 
         If bHasTag = True Then
             pTextElement.Text = vStrippedText
@@ -2129,7 +2111,6 @@ FinishOff:
         End If
 
         pTextElement.ScaleText = False
-        pCurrentElement = CType(pTextElement, IElement)
         Call GetTextSize(pTextElement, dValue, dHeight, pDisplay)
         'dWidth is the set width of the box
         If dValue > dWidth Then
@@ -2240,7 +2221,6 @@ FinishOff:
                     pTextElement.Text = sLabelString
                 End If
                 pTextElement.ScaleText = False
-                pCurrentElement = CType(pTextElement, IElement)
                 Call GetTextSize(pTextElement, dValue, dHeight, pDisplay)
                 sSpaceElement = "."
                 Do While dValue <= dWidth
@@ -2252,7 +2232,6 @@ FinishOff:
                         pTextElement.Text = sCurrentElement
                     End If
                     pTextElement.ScaleText = False
-                    pCurrentElement = CType(pTextElement, IElement)
                     Call GetTextSize(pTextElement, dValue, dHeight, pDisplay)
                     sSpaceElement = sSpaceElement & "."
                 Loop
@@ -2279,7 +2258,6 @@ FinishOff:
                         pTextElement.Text = sCurrentElement
                     End If
                     pTextElement.ScaleText = False
-                    pCurrentElement = CType(pTextElement, IElement)
                     Call GetTextSize(pTextElement, dValue, dHeight, pDisplay)
                     sSpaceElement = sSpaceElement & "."
                 Loop
@@ -2316,7 +2294,6 @@ FinishOff:
 
     Private Function MakeTitleGroup(ByRef pUpperLeft As IPoint, ByRef pDisplay As IDisplay) As IElement
 
-        Dim dYShift As Object
         Dim dXShift As Object
         Dim a As Object
         Dim pPointClone As IClone
@@ -2334,7 +2311,6 @@ FinishOff:
         m_pColumnDisplayOrder.GetAllProperties(vKey, vValue)
 
         pGroupElement = New GroupElement
-        dYShift = 0
         dXShift = 0
 
         pPointClone = CType(pUpperLeft, IClone)
@@ -2394,7 +2370,6 @@ FinishOff:
 
     Private Function MakeBreakGroup(ByRef vRowOID As Object, ByRef pUpperLeft As IPoint, ByRef pDisplay As IDisplay, ByRef bUseAlternateBackground As Boolean) As IElement
 
-        Dim dYShift As Object
         Dim dXShift As Object
         Dim a As Object
         Dim pPointClone As IClone
@@ -2412,7 +2387,6 @@ FinishOff:
 
         m_pColumnDisplayOrder.GetAllProperties(vKey, vValue)
         pGroupElement = New GroupElement
-        dYShift = 0
         dXShift = 0
         pPointClone = CType(pUpperLeft, IClone)
 
@@ -2478,7 +2452,6 @@ FinishOff:
 
     Private Function MakeRowGroup(ByRef vRowOID As Object, ByRef pUpperLeft As IPoint, ByRef pDisplay As IDisplay, ByRef bUseAlternateBackground As Boolean) As IElement
 
-        Dim dYShift As Object
         Dim dXShift As Object
         Dim a As Object
         Dim pPointClone As IClone
@@ -2496,7 +2469,6 @@ FinishOff:
 
         m_pColumnDisplayOrder.GetAllProperties(vKey, vValue)
         pGroupElement = New GroupElement
-        dYShift = 0
         dXShift = 0
 
         pPointClone = CType(pUpperLeft, IClone)
@@ -2631,11 +2603,6 @@ FinishOff:
 
     Private Function PopulateRowsValuesPropertySet(ByRef pCursor As ICursor, ByRef pTable As ITable) As IPropertySet
 
-        Dim pReference As Object
-        Dim pApp As IApplication
-        pReference = CreateObject("esriFramework.AppRef")
-        pApp = CType(pReference, IApplication)
-
         Dim a As Object
         Dim b As Object
         Dim bCombine As Boolean
@@ -2644,7 +2611,6 @@ FinishOff:
         Dim pVals As IPropertySet
         Dim pRow As IRow
         Dim sCurrentValue As String
-        Dim sPreviousValue As String
         Dim sCurrentRowString As String 'Value of entire row
         Dim sPreviousRowString As String
         Dim vKey As Object
@@ -3347,7 +3313,7 @@ FinishOff:
         pSpatialFilter.SpatialRel = spatialRelation
         pSpatialFilter.WhereClause = whereClause
 
-        pQueryFilter = CType(pSpatialFilter, IQueryFilter)
+        pQueryFilter = pSpatialFilter
 
         '=========================
         'Search the layer's definition selection set if it has one
@@ -3393,7 +3359,6 @@ FinishOff:
     Private Function ClearRepeatingText(ByRef pRowElement As IElement, ByRef vRowOID As Object, ByRef vPreviousRowOID As Object) As IElement
         'Blanks the column text of a row that repeats the previous row.
 
-        Dim bContinueSearch As Boolean
         Dim a As Object 'counts each column
         Dim b As Object
         Dim pColumnElement As IElement
@@ -3412,7 +3377,6 @@ FinishOff:
 
         m_pColumnDisplayOrder.GetAllProperties(vKey, vValue)
 
-        bContinueSearch = True
         pGroupElement = CType(pRowElement, IGroupElement)
         ' Blanks cells left to right while they equal the previous row, stopping at the first
         ' differing column. Grid-based columns are neither blanked nor stop the scan. Stored
@@ -3441,8 +3405,7 @@ FinishOff:
         Next a
 
 
-        pColumnElement = CType(pGroupElement, IElement)
-        ClearRepeatingText = pColumnElement
+        ClearRepeatingText = CType(pGroupElement, IElement)
 
 
     End Function
@@ -3487,7 +3450,6 @@ FinishOff:
         Dim pRelEnv As IEnvelope
         Dim pRelEnv2 As IEnvelope
         Dim pWrapEnv As IEnvelope
-        Dim pRelOp As IRelationalOperator
         Dim lStep2 As Object
         Dim dSpaceAdded As Object
         Dim bLoopRepeat As Boolean
@@ -3496,7 +3458,6 @@ FinishOff:
         pRelEnv = New Envelope
         pElement.QueryBounds(Display, pRelEnv)
         pRelEnv2 = pRelEnv.Envelope
-        pRelOp = CType(pRelEnv2, IRelationalOperator)
 
         WrapOffset = 0
 
@@ -3529,7 +3490,6 @@ FinishOff:
                 'positive amount is shift down, negative is shift up
                 pRelEnv2.Offset(0, -0.1)
 
-                pRelOp = CType(pRelEnv2, IRelationalOperator)
                 bLoopRepeat = True
                 bOverlap = False
             Else
