@@ -218,23 +218,23 @@ Public Class LorvoNiaManager
         m_pExpressionEvaluator = New FENDEVEXExpressionEvaluator
         m_pMapSeriesManager = New FENDEVEXMapSeriesManager
 
-        Dim pDataFrameKeyCharacterColor As IColor
+        Dim pFillColor As IColor
 
-        pDataFrameKeyCharacterColor = New RgbColor
-        pDataFrameKeyCharacterColor.RGB = Convert.ToUInt32(VB.RGB(0, 0, 0))
-        pDataFrameKeyCharacterColor.NullColor = True
+        pFillColor = New RgbColor
+        pFillColor.RGB = Convert.ToUInt32(VB.RGB(0, 0, 0))
+        pFillColor.NullColor = True
 
         'keep background symbols if they are de-selected as opposed to reverting to the default symbol
         Dim pFill As IFillSymbol
         pFill = New SimpleFillSymbol
-        pFill.Color = pDataFrameKeyCharacterColor
+        pFill.Color = pFillColor
         Dim pLineSymbol As ILineSymbol
         pLineSymbol = New SimpleLineSymbol
-        Dim m_pRGB As IColor
-        m_pRGB = New RgbColor
-        m_pRGB.NullColor = True
-        m_pRGB.RGB = Convert.ToUInt32(VB.RGB(0, 0, 0))
-        pLineSymbol.Color = m_pRGB
+        Dim pLineColor As IColor
+        pLineColor = New RgbColor
+        pLineColor.NullColor = True
+        pLineColor.RGB = Convert.ToUInt32(VB.RGB(0, 0, 0))
+        pLineSymbol.Color = pLineColor
         pFill.Outline = pLineSymbol
         ' Columns without a background still get a rectangle drawn with this null-colored fill and
         ' outline. Every column cell therefore keeps the background-plus-text pair that
@@ -581,11 +581,11 @@ Public Class LorvoNiaManager
 
         Dim bMakeRowbackgroundsSameHeight As Boolean
         Dim bBreakColumn As Boolean
-        Dim dShowTitle As Boolean
+        Dim bShowTitle As Boolean
         Dim bHasPreviousRow As Boolean
-        Dim bFirstRowToJob As Boolean
+        Dim bHasCarriedRow As Boolean
         Dim bTitleRequired As Boolean
-        Dim bMoveColumns As Boolean
+        Dim bSortColumn As Boolean
         Dim bAlternateBackground As Boolean
         Dim bCreateBreak As Boolean
 
@@ -595,14 +595,14 @@ Public Class LorvoNiaManager
         Dim dElementWidth As Object
         Dim dProjEndFrame As Object
         Dim a As Object
-        Dim lColStep As Object
+        Dim lRowCount As Object
         Dim lStep As Integer
         Dim lStep2 As Integer
 
         Dim vKey As Object
         Dim vVal As Object
-        Dim vKeys2 As Object
-        Dim vValues2 As Object
+        Dim vRowOIDs As Object
+        Dim vListings As Object
         Dim vRowOID As Object
         Dim vPreviousRowOID As Object
         Dim vCarriedRowOID As Object
@@ -616,15 +616,15 @@ Public Class LorvoNiaManager
         Dim colClearArray As Collection
         Dim pElement As IElement
         Dim pElementProperties As IElementProperties
-        Dim p_EnvClone As IEnvelope
+        Dim pEnvClone As IEnvelope
         Dim pFrameElement As IFrameElement
         Dim pMGon As IGeometry
-        Dim pEnv3 As IEnvelope
-        Dim pTempColumns As IElement
+        Dim pCellEnvelope As IEnvelope
+        Dim pIndexFrame As IElement
         Dim pENV As IEnvelope 'Env of the Index Box
         Dim pIndexTmpTable As ITable
         Dim pPageIndexProjection As IGeometry
-        Dim vKeys As IPropertySet
+        Dim pFirstColumnListings As IPropertySet
         Dim pCursor As ICursor
         Dim pSortDescription As ITableSort
         Dim pQueryFilter As IQueryFilter
@@ -634,7 +634,7 @@ Public Class LorvoNiaManager
         Dim pPtEnv As IPoint
         Dim sCurrentName As String
         Dim sFieldName As String
-        Dim sStartSorting As String
+        Dim sSortFields As String
 
         Dim pApp As IApplication
         pApp = CreateObject("esriFramework.AppRef")
@@ -702,12 +702,12 @@ Public Class LorvoNiaManager
             '==============================
             pElement = CType(m_pDataFrame, IElement)
             pClone = CType(pElement.Geometry.Envelope, IClone)
-            p_EnvClone = CType(pClone.Clone, IEnvelope)
+            pEnvClone = CType(pClone.Clone, IEnvelope)
 
             'transform the index shape
             If pDataFrameDisplay.DisplayTransformation.Rotation <> 0 Then
                 'projection and transformation done simultaneously
-                pMGon = Env2Polygon(p_EnvClone)
+                pMGon = Env2Polygon(pEnvClone)
                 ' A rotated frame covers a rotated area in map space, which an envelope cannot
                 ' hold. The rectangle is therefore turned into a polygon and moved, scaled and
                 ' rotated in one step.
@@ -716,8 +716,8 @@ Public Class LorvoNiaManager
 
             Else
                 ' Unrotated frames are converted in place from page to map units.
-                TransformRectFromPageToMapUnits(p_EnvClone, pMxDoc)
-                pMGon = Env2Polygon(p_EnvClone)
+                TransformRectFromPageToMapUnits(pEnvClone, pMxDoc)
+                pMGon = Env2Polygon(pEnvClone)
                 m_pPageIndexShape = pMGon
             End If
         End If
@@ -734,15 +734,15 @@ Public Class LorvoNiaManager
                 For lStep2 = 0 To m_pIndexGrid.ColumnCount - 1
                     'Extent Rectangle of the box envelope is in Page Topology
                     General_Functions.UpdateStatusBar("Indexing grid " & m_pIndexGrid.XLabel(lStep2) & "-" & m_pIndexGrid.YLabel(lStep), False, False, True)
-                    pEnv3 = New Envelope
-                    m_pIndexGrid.QueryCellExtent(lStep, lStep2, m_pDataFrame, pEnv3)
+                    pCellEnvelope = New Envelope
+                    m_pIndexGrid.QueryCellExtent(lStep, lStep2, m_pDataFrame, pCellEnvelope)
 
-                    pClone = CType(pEnv3, IClone)
-                    p_EnvClone = CType(pClone.Clone, IEnvelope)
+                    pClone = CType(pCellEnvelope, IClone)
+                    pEnvClone = CType(pClone.Clone, IEnvelope)
 
                     If pDataFrameDisplay.DisplayTransformation.Rotation <> 0 Then
                         'Rotating centered grid
-                        pMGon = Env2Polygon(p_EnvClone)
+                        pMGon = Env2Polygon(pEnvClone)
                         pPageIndexProjection = TransformRotatedPageUnitsToMapUnits(pMGon, pMxDoc.PageLayout, m_pDataFrame, True, lStep, lStep2, m_pIndexGrid.RowCount, m_pIndexGrid.ColumnCount)
 
                         pPageIndexProjection.SpatialReference = m_pDataFrame.Map.SpatialReference
@@ -750,10 +750,10 @@ Public Class LorvoNiaManager
                         IndexShape(pPageIndexProjection, pIndexTmpTable, pDisplay, m_pIndexGrid.YLabel(lStep), m_pIndexGrid.XLabel(lStep2))
                     Else
                         'Non-Rotating
-                        TransformRectFromPageToMapUnits(p_EnvClone, pMxDoc)
+                        TransformRectFromPageToMapUnits(pEnvClone, pMxDoc)
 
                         ' Unrotated cells are passed on as the converted envelope itself.
-                        pMGon = p_EnvClone
+                        pMGon = pEnvClone
 
                         IndexShape(pMGon, pIndexTmpTable, pDisplay, m_pIndexGrid.YLabel(lStep), m_pIndexGrid.XLabel(lStep2))
 
@@ -768,10 +768,10 @@ Public Class LorvoNiaManager
             'Extent Rectangle of the box envelope is in Page Topology
             pElement = CType(m_pDataFrame, IElement)
             pClone = CType(pElement.Geometry.Envelope, IClone)
-            p_EnvClone = CType(pClone.Clone, IEnvelope)
+            pEnvClone = CType(pClone.Clone, IEnvelope)
 
             If pDataFrameDisplay.DisplayTransformation.Rotation <> 0 Then
-                pMGon = Env2Polygon(p_EnvClone)
+                pMGon = Env2Polygon(pEnvClone)
                 pPageIndexProjection = TransformRotatedPageUnitsToMapUnits(pMGon, pMxDoc.PageLayout, m_pDataFrame)
 
                 pPageIndexProjection.SpatialReference = m_pDataFrame.Map.SpatialReference
@@ -779,9 +779,9 @@ Public Class LorvoNiaManager
 
             Else
                 'Non-Rotating
-                TransformRectFromPageToMapUnits(p_EnvClone, pMxDoc)
+                TransformRectFromPageToMapUnits(pEnvClone, pMxDoc)
 
-                pMGon = p_EnvClone
+                pMGon = pEnvClone
                 IndexShape(pMGon, pIndexTmpTable, pDisplay, "", "")
 
             End If
@@ -800,9 +800,9 @@ Public Class LorvoNiaManager
             pQueryFilter.WhereClause = ""
             pCompare = New clsTableSortNumberAware
 
-            Dim bool As Boolean
+            Dim bHasSortField As Boolean
 
-            bool = False
+            bHasSortField = False
 
             ' Sort fields are every sort-order entry whose value is True, joined with commas in
             ' property-set order. All fields share one direction and compare case-insensitively.
@@ -810,30 +810,30 @@ Public Class LorvoNiaManager
             m_pColumnSortOrder.GetAllProperties(vKey, vVal)
 
             For a = 0 To m_pColumnSortOrder.Count - 1
-                bMoveColumns = vVal(a)
+                bSortColumn = vVal(a)
                 sFieldName = vKey(a)
-                If bMoveColumns = True Then
-                    If bool = True Then
-                        sStartSorting = sStartSorting & "," & sFieldName
+                If bSortColumn = True Then
+                    If bHasSortField = True Then
+                        sSortFields = sSortFields & "," & sFieldName
                     Else
-                        sStartSorting = sFieldName
-                        bool = True
+                        sSortFields = sFieldName
+                        bHasSortField = True
                     End If
                 End If
             Next a
 
-            pSortDescription.Fields = sStartSorting
+            pSortDescription.Fields = sSortFields
 
             For a = 0 To m_pColumnSortOrder.Count - 1
-                bMoveColumns = vVal(a)
+                bSortColumn = vVal(a)
                 sFieldName = vKey(a)
-                If bMoveColumns = True Then
+                If bSortColumn = True Then
                     pSortDescription.Ascending(sFieldName) = m_bSortAscending
                     pSortDescription.CaseSensitive(sFieldName) = False
                 End If
             Next a
 
-            If VB.Len(sStartSorting) > 0 Then
+            If VB.Len(sSortFields) > 0 Then
                 pSortDescription.QueryFilter = pQueryFilter
                 pSortDescription.Compare = pCompare
                 pSortDescription.Table = pIndexTmpTable
@@ -880,9 +880,9 @@ Public Class LorvoNiaManager
 
         colClearArray = Nothing
 
-        pTempColumns = CType(m_pIndexElement, IElement)
+        pIndexFrame = CType(m_pIndexElement, IElement)
 
-        pENV = pTempColumns.Geometry.Envelope
+        pENV = pIndexFrame.Geometry.Envelope
 
         pPtEnv = pENV.UpperLeft
 
@@ -893,7 +893,7 @@ Public Class LorvoNiaManager
         m_pColumnDisplayOrder.GetAllProperties(vKey, vVal)
 
         'Check the project options for the title and group.
-        dShowTitle = False
+        bShowTitle = False
         bBreakColumn = False
 
         ' One column with ShowTitle makes a title row across all columns, with the others shown
@@ -902,14 +902,14 @@ Public Class LorvoNiaManager
             'needs to check everyone as each column could have it enabled.
             pColumnProperties = m_pColumnsProperties.GetProperty(vKey(a))
             If pColumnProperties.GetProperty("ShowTitle") Then
-                dShowTitle = True
+                bShowTitle = True
             End If
             If pColumnProperties.GetProperty("BreakColumn") Then
                 bBreakColumn = True
             End If
         Next a
 
-        lColStep = 0
+        lRowCount = 0
         dProjSection = 0
         dColWidth = 0
 
@@ -918,7 +918,7 @@ Public Class LorvoNiaManager
 
         bAlternateBackground = False
         bTitleRequired = True
-        bFirstRowToJob = False
+        bHasCarriedRow = False
         bHasPreviousRow = False
 
         ' Wrap offsets are computed only for left-to-right layouts. The right-to-left mirror runs
@@ -929,27 +929,27 @@ Public Class LorvoNiaManager
         End If
 
         'sets the current bucket of all listings.
-        vKeys = m_pTempSavedListings.GetProperty(vKey(0))
-        vKeys.GetAllProperties(vKeys2, vValues2)
+        pFirstColumnListings = m_pTempSavedListings.GetProperty(vKey(0))
+        pFirstColumnListings.GetAllProperties(vRowOIDs, vListings)
 
         dMarginOffset = 0
         bMakeRowbackgroundsSameHeight = False
 
         ' One pass past the last listing places the last row when it was carried over.
-        For a = 0 To vKeys.Count
-            If a = vKeys.Count Then
-                If bFirstRowToJob = False Then Exit For
+        For a = 0 To pFirstColumnListings.Count
+            If a = pFirstColumnListings.Count Then
+                If bHasCarriedRow = False Then Exit For
             Else
-                vRowOID = vKeys2(a)
+                vRowOID = vRowOIDs(a)
             End If
 
-            If Right(CStr(CInt(lColStep)), 1) = "0" Then
-                General_Functions.UpdateStatusBar("Placing listings on layout: " & CStr(lColStep), False, False, True)
+            If Right(CStr(CInt(lRowCount)), 1) = "0" Then
+                General_Functions.UpdateStatusBar("Placing listings on layout: " & CStr(lRowCount), False, False, True)
             End If
             '==============
             ' Title Section
             '==============
-            If dShowTitle = True And bTitleRequired = True Then
+            If bShowTitle = True And bTitleRequired = True Then
                 ' A title row goes at the top of each column, and bTitleRequired is set again
                 ' whenever a new column starts. If the title alone overflows the frame, placing
                 ' stops altogether.
@@ -1017,7 +1017,7 @@ Public Class LorvoNiaManager
             '==========================
             '  Place the row carried over from the last section
             '==========================
-            If bFirstRowToJob = True Then
+            If bHasCarriedRow = True Then
                 If bBreakColumn And bHasPreviousRow Then
                     If RowNeedsBreak(vCarriedRowOID, vCarriedPreviousRowOID) Then
                         pElement = MakeBreakGroup(vCarriedRowOID, pDrawPoint, pDisplay, bAlternateBackground)
@@ -1062,8 +1062,8 @@ Public Class LorvoNiaManager
                 m_pIndexElement.AddElement(pElement)
                 pDrawPoint.Y = pDrawPoint.Y - GetElementHeight(pElement, pDisplay) - dMarginOffset
                 bAlternateBackground = Not bAlternateBackground
-                bFirstRowToJob = False
-                If a = vKeys.Count Then Exit For
+                bHasCarriedRow = False
+                If a = pFirstColumnListings.Count Then Exit For
             End If
 
             '==========================
@@ -1128,7 +1128,7 @@ Public Class LorvoNiaManager
                 bAlternateBackground = Not bAlternateBackground
                 pLastRowGroup = pElement
             Else
-                bFirstRowToJob = True
+                bHasCarriedRow = True
                 vCarriedRowOID = vRowOID
                 vCarriedPreviousRowOID = vPreviousRowOID
                 If bMakeRowbackgroundsSameHeight = True Then
@@ -1175,10 +1175,9 @@ Public Class LorvoNiaManager
                 End If
             End If
 
-            ' lColStep counts processed rows for the status text, not columns.
             bHasPreviousRow = True
             vPreviousRowOID = vRowOID
-            lColStep = lColStep + 1
+            lRowCount = lRowCount + 1
         Next a
 
 
@@ -1418,7 +1417,7 @@ Public Class LorvoNiaManager
         Dim pElementProperties As IElementProperties
         Dim pFeatureLayer As IFeatureLayer
         Dim pIndexTable As ITable
-        Dim pLayer2 As ILayer
+        Dim pLayer As ILayer
         Dim pMap As IMap
         Dim pMapFrameMapGrids As IMapGrids
         Dim pMapGrid As IMapGrid
@@ -1559,18 +1558,18 @@ Public Class LorvoNiaManager
             Select Case lListingSource
                 Case 0
                     'Datasource
-                    pLayer2 = General_Functions.FindFeatureLayer(sLayerName, (pSeriesFrame.Map))
-                    If TypeOf pLayer2 Is IFeatureLayer Then
+                    pLayer = General_Functions.FindFeatureLayer(sLayerName, (pSeriesFrame.Map))
+                    If TypeOf pLayer Is IFeatureLayer Then
                         bLayerFound = True
-                        pFeatureLayer = CType(pLayer2, IFeatureLayer)
+                        pFeatureLayer = CType(pLayer, IFeatureLayer)
                         pDisplayTable = CType(pFeatureLayer, IDisplayTable)
                         pIndexTable = pDisplayTable.DisplayTable
                     End If
                 Case 1
                     'Annotation
-                    pLayer2 = General_Functions.FindFeatureLayer(sLayerName, (pSeriesFrame.Map))
-                    If TypeOf pLayer2 Is ICoverageAnnotationLayer Or TypeOf pLayer2 Is IFDOGraphicsLayer Then
-                        pAnnoLayer = pLayer2
+                    pLayer = General_Functions.FindFeatureLayer(sLayerName, (pSeriesFrame.Map))
+                    If TypeOf pLayer Is ICoverageAnnotationLayer Or TypeOf pLayer Is IFDOGraphicsLayer Then
+                        pAnnoLayer = pLayer
                         bLayerFound = True
                     End If
 
@@ -1817,7 +1816,7 @@ FinishOff:
         Dim pColumnFontSymbol As ISymbol
         Dim pTextPosition As IPoint
         Dim pTextElement As ITextElement
-        Dim pBreakGroupElement As IElement
+        Dim pBackgroundElement As IElement
         Dim pPlaceElement As IElement
         Dim pRowRectangleElement As IFillShapeElement
         Dim pRowGroupElement As IGroupElement
@@ -1827,7 +1826,7 @@ FinishOff:
         Dim sAlignment As String
         Dim pElementProperties As IElementProperties
         Dim pMainFontSymbol As ISimpleTextSymbol
-        Dim pTitleText As String
+        Dim sTitleText As String
         Dim pTitleFontSymbol As ISymbol
         Dim sTitleAlignment As String
         Dim pTitleBackgroundSymbol As ISymbol
@@ -1850,7 +1849,7 @@ FinishOff:
         bShowMissingLetters = pColumnProperties.GetProperty("ShowMissingLetters")
         dBreakSpacing = pColumnProperties.GetProperty("BreakSpacing")
         pBreakFontSymbol = pColumnProperties.GetProperty("BreakFontSymbol")
-        pTitleText = pColumnProperties.GetProperty("Title")
+        sTitleText = pColumnProperties.GetProperty("Title")
         bDisplayTitle = pColumnProperties.GetProperty("ShowTitle")
         pTitleFontSymbol = pColumnProperties.GetProperty("TitleFontSymbol")
         pTitleBackgroundSymbol = pColumnProperties.GetProperty("TitleBackgroundSymbol")
@@ -1933,7 +1932,7 @@ FinishOff:
             pRowRectangleElement.Symbol = CType(m_pNullBackgroundSymbol, IFillSymbol)
         End If
 
-        pBreakGroupElement = CType(pRowRectangleElement, IElement)
+        pBackgroundElement = CType(pRowRectangleElement, IElement)
 
         pStartingEnvelope = New EnvelopeClass
         pStartingEnvelope.PutCoords(0, 0, dWidth, dRectY)
@@ -1941,7 +1940,7 @@ FinishOff:
         pTransform = pStartingEnvelope
         ' The rectangle is built at the origin, then moved so its top edge sits at UpperLeft.Y.
         pTransform.Move(UpperLeft.X, UpperLeft.Y - dRectY)
-        pBreakGroupElement.Geometry = pStartingEnvelope
+        pBackgroundElement.Geometry = pStartingEnvelope
 
         pTextPosition = New PointClass
 
@@ -1965,7 +1964,7 @@ FinishOff:
 
         pRowGroupElement = New GroupElement
 
-        pElementProperties = CType(pBreakGroupElement, IElementProperties)
+        pElementProperties = CType(pBackgroundElement, IElementProperties)
         ' These names are how MakeBackgroundsSameHeight finds the background.
         pElementProperties.Name = "COLUMNBACKGROUND"
         pElementProperties = CType(pPlaceElement, IElementProperties)
@@ -1973,7 +1972,7 @@ FinishOff:
 
 
         'Give a name to the IElements so that the group name is consistant.
-        pRowGroupElement.AddElement(pBreakGroupElement)
+        pRowGroupElement.AddElement(pBackgroundElement)
         pRowGroupElement.AddElement(pPlaceElement)
 
         pRowElement = CType(pRowGroupElement, IElement)
@@ -2565,7 +2564,7 @@ FinishOff:
         Dim bReturn As Boolean
         Dim a As Object
         Dim pColumnProperties As IPropertySet
-        Dim pRow2 As IPropertySet
+        Dim pRow As IPropertySet
         Dim bBreakCol As Boolean
         Dim sCurrentFirstGroupID As String
         Dim sPreviousFirstGroupID As String
@@ -2583,10 +2582,10 @@ FinishOff:
         For a = 0 To m_pColumnDisplayOrder.Count - 1
             pColumnProperties = m_pColumnsProperties.GetProperty(vKey(a))
             bBreakCol = pColumnProperties.GetProperty("BreakColumn")
-            pRow2 = m_pTempSavedListings.GetProperty(vKey(a))
+            pRow = m_pTempSavedListings.GetProperty(vKey(a))
             If bBreakCol = True Then
-                sCurrentFirstGroupID = Left(CStr(pRow2.GetProperty(CStr(vRowOID))), 1)
-                sPreviousFirstGroupID = Left(CStr(pRow2.GetProperty(CStr(vPreviousRowOID))), 1)
+                sCurrentFirstGroupID = Left(CStr(pRow.GetProperty(CStr(vRowOID))), 1)
+                sPreviousFirstGroupID = Left(CStr(pRow.GetProperty(CStr(vPreviousRowOID))), 1)
                 If IsNumeric(sCurrentFirstGroupID) = False Then
                     If StrComp(sCurrentFirstGroupID, sPreviousFirstGroupID, vbTextCompare) <> 0 Then
                         bReturn = True
@@ -2620,7 +2619,7 @@ FinishOff:
         Dim sCurrentCombinedValue As String
         Dim sPreviousCombinedValue As String
         Dim lPrevOIDs As Integer
-        Dim pField As Object
+        Dim lFieldIndex As Object
         Dim vArray() As String
 
         ' Result layout: one property set per display column, each mapping a row OID (as text) to
@@ -2660,8 +2659,8 @@ FinishOff:
                 pColProperty = pVals.GetProperty(vKey(a))
                 ' Display-order keys are used as field names in the scratch table, whose fields
                 ' were built from the column names. Both property sets must hold the same names.
-                pField = pTable.FindField(vKey(a))
-                sCurrentValue = CStr(pRow.Value(CInt(pField)))
+                lFieldIndex = pTable.FindField(vKey(a))
+                sCurrentValue = CStr(pRow.Value(CInt(lFieldIndex)))
                 sCurrentRowString = sCurrentRowString & sCurrentValue
                 ' The combine key is every display column except the last. Two rows therefore
                 ' combine when they differ only in the last column.
@@ -2767,18 +2766,18 @@ FinishOff:
 
     Private Sub IndexShape(ByRef Shape As IGeometry, ByRef pTable As ITable, ByRef pDisplay As IDisplay, Optional ByRef Row As String = "", Optional ByRef Column As String = "")
 
-        Dim bContained As Boolean
+        Dim bEmptyRow As Boolean
         Dim bListingFeatureWithinIndexMask As Boolean
-        Dim bOver1 As Boolean
-        Dim bOver2 As Boolean
+        Dim bContains As Boolean
+        Dim bCrosses As Boolean
         Dim bPass As Boolean
-        Dim bOver3 As Boolean
-        Dim db As Boolean
+        Dim bOverlaps As Boolean
+        Dim bHasCenter As Boolean
         Dim a As Object
         Dim pArea As IArea
         Dim pBuffer As IRowBuffer
         Dim pPoint As IPoint
-        Dim pClonePoint As IClone
+        Dim pGeometryClone As IClone
         Dim pCompGraphicsLayer As ICompositeGraphicsLayer
         Dim pCoverageAnnoLayer As ICoverageAnnotationLayer2
         Dim pDisplayTable As IDisplayTable
@@ -2847,7 +2846,7 @@ FinishOff:
 
                         'This section determines the center point of the geometry.
                         pPoint = New Point
-                        db = True
+                        bHasCenter = True
 
                         ' Picks a center point per dimension: a point itself, an envelope center
                         ' for other 0-dimension shapes, a line's midpoint, an area's centroid.
@@ -2866,14 +2865,14 @@ FinishOff:
                             pArea = CType(pGeometry, IArea)
                             pPoint = pArea.Centroid
                         Else
-                            db = False
+                            bHasCenter = False
                         End If
 
                         bListingFeatureWithinIndexMask = True
                         ' With center-only indexing, lines and polygons are reduced to their
                         ' center point and must lie inside Shape, which is the current cell or
                         ' box. Other shapes keep their own geometry for the test.
-                        If m_bIndexCenterOnly = True And db = True Then
+                        If m_bIndexCenterOnly = True And bHasCenter = True Then
                             '=========================
                             'This category indexes on the centroid if it lies within the mask.
                             '=========================
@@ -2914,20 +2913,20 @@ FinishOff:
                         ' Options 0 and 2 accept features contained in, crossing or overlapping
                         ' the page index shape. Options 1 and 3 accept only contained ones.
                         If m_lSelectionOption = 0 Or m_lSelectionOption = 2 Then
-                            bOver1 = True
-                            bOver2 = True
-                            bOver3 = True
+                            bContains = True
+                            bCrosses = True
+                            bOverlaps = True
 
                             ' Errors in these three tests are skipped. A test that fails keeps its
                             ' preset True.
                             On Error Resume Next
-                            bOver1 = pRelationalOperator.Contains(pGeometry)
-                            bOver2 = pRelationalOperator.Crosses(pGeometry)
+                            bContains = pRelationalOperator.Contains(pGeometry)
+                            bCrosses = pRelationalOperator.Crosses(pGeometry)
 
-                            bOver3 = pRelationalOperator.Overlaps(pGeometry)
+                            bOverlaps = pRelationalOperator.Overlaps(pGeometry)
                             On Error GoTo 0
 
-                            If bOver1 = False And bOver2 = False And bOver3 = False Then
+                            If bContains = False And bCrosses = False And bOverlaps = False Then
                                 bPass = False
                             End If
                         ElseIf m_lSelectionOption = 1 Or m_lSelectionOption = 3 Then
@@ -2958,7 +2957,7 @@ FinishOff:
                                 pOIDTable = CType(pFeatureClass, ITable)
                                 pOIDFeature = pFeature
                             End If
-                            bContained = True
+                            bEmptyRow = True
 
                             pBuffer = pTable.CreateRowBuffer
 
@@ -2973,11 +2972,11 @@ FinishOff:
                                 ' non-empty text.
                                 If sLabelString <> "" Then
                                     'value was found
-                                    bContained = False
+                                    bEmptyRow = False
                                 End If
                             Next a
 
-                            If bContained = False Then
+                            If bEmptyRow = False Then
                                 pCursor.InsertRow(pBuffer)
                             End If
                         End If
@@ -3010,13 +3009,13 @@ FinishOff:
                     pElement = pEnumElement.Next
                     Do Until pElement Is Nothing
                         If TypeOf pElement Is ITextElement And pElement.Geometry.IsEmpty = False Then
-                            pClonePoint = CType(pElement.Geometry, IClone)
-                            pGeometry = CType(pClonePoint.Clone, IGeometry)
+                            pGeometryClone = CType(pElement.Geometry, IClone)
+                            pGeometry = CType(pGeometryClone.Clone, IGeometry)
                             pSpatialReference = m_pDataFrame.Map.SpatialReference
                             pGeometry.Project(pSpatialReference)
 
                             pPoint = New Point
-                            db = True
+                            bHasCenter = True
                             If pGeometry.Dimension = esriGeometryDimension.esriGeometry0Dimension Then
                                 If pGeometry.GeometryType = esriGeometryType.esriGeometryPoint Then
                                     pPoint = CType(pGeometry, IPoint)
@@ -3031,7 +3030,7 @@ FinishOff:
                                 pArea = CType(pGeometry, IArea)
                                 pPoint = pArea.Centroid
                             Else
-                                db = False
+                                bHasCenter = False
                             End If
 
                             If pPoint.IsEmpty Then
@@ -3051,7 +3050,7 @@ FinishOff:
 
 
                             bListingFeatureWithinIndexMask = True
-                            If m_bIndexCenterOnly = True And db = True Then
+                            If m_bIndexCenterOnly = True And bHasCenter = True Then
                                 '=========================
                                 'This category indexes on the centroid if it lies within the mask.
                                 '=========================
@@ -3111,7 +3110,7 @@ FinishOff:
                                 pTmpFields.Add(Column, "COLUMN")
                                 pTmpFields.Add(dblCenterX, "CENTERX")
                                 pTmpFields.Add(dblCenterY, "CENTERY")
-                                bContained = True
+                                bEmptyRow = True
                                 pBuffer = pTable.CreateRowBuffer
 
                                 For a = 0 To m_pColumnNames.Count - 1
@@ -3123,10 +3122,10 @@ FinishOff:
                                     pBuffer.Value(pTable.FindField(vFieldName)) = sLabelString
                                     If sLabelString <> "" Then
                                         'value was found
-                                        bContained = False
+                                        bEmptyRow = False
                                     End If
                                 Next a
-                                If bContained = False Then
+                                If bEmptyRow = False Then
                                     pCursor.InsertRow(pBuffer)
                                 End If
 
@@ -3163,13 +3162,13 @@ FinishOff:
                     pElement = pEnumElement.Next
                     Do Until pElement Is Nothing
                         If TypeOf pElement Is ITextElement And pElement.Geometry.IsEmpty = False Then
-                            pClonePoint = CType(pElement.Geometry, IClone)
-                            pGeometry = CType(pClonePoint.Clone, IGeometry)
+                            pGeometryClone = CType(pElement.Geometry, IClone)
+                            pGeometry = CType(pGeometryClone.Clone, IGeometry)
                             pSpatialReference = m_pDataFrame.Map.SpatialReference
                             pGeometry.Project(pSpatialReference)
 
                             pPoint = New Point
-                            db = True
+                            bHasCenter = True
                             If pGeometry.Dimension = esriGeometryDimension.esriGeometry0Dimension Then
                                 If pGeometry.GeometryType = esriGeometryType.esriGeometryPoint Then
                                     pPoint = CType(pGeometry, IPoint)
@@ -3184,7 +3183,7 @@ FinishOff:
                                 pArea = CType(pGeometry, IArea)
                                 pPoint = pArea.Centroid
                             Else
-                                db = False
+                                bHasCenter = False
                             End If
 
                             If pPoint.IsEmpty Then
@@ -3203,7 +3202,7 @@ FinishOff:
                             End If
 
                             bListingFeatureWithinIndexMask = True
-                            If m_bIndexCenterOnly = True And db = True Then
+                            If m_bIndexCenterOnly = True And bHasCenter = True Then
                                 '=========================
                                 'This category indexes on the centroid if it lies within the mask.
                                 '=========================
@@ -3259,7 +3258,7 @@ FinishOff:
                                 pTmpFields.Add(Column, "COLUMN")
                                 pTmpFields.Add(dblCenterX, "CENTERX")
                                 pTmpFields.Add(dblCenterY, "CENTERY")
-                                bContained = True
+                                bEmptyRow = True
                                 pBuffer = pTable.CreateRowBuffer
 
                                 For a = 0 To m_pColumnNames.Count - 1
@@ -3271,10 +3270,10 @@ FinishOff:
                                     pBuffer.Value(pTable.FindField(vFieldName)) = sLabelString
                                     If sLabelString <> "" Then
                                         'value was found
-                                        bContained = False
+                                        bEmptyRow = False
                                     End If
                                 Next a
-                                If bContained = False Then
+                                If bEmptyRow = False Then
                                     pCursor.InsertRow(pBuffer)
                                 End If
 
@@ -3367,8 +3366,8 @@ FinishOff:
         Dim pTextElement As ITextElement
         Dim pColumnProperty As IPropertySet
         Dim pRow As IPropertySet
-        Dim sRowOID As String
-        Dim sPreviousRowOID As String
+        Dim sRowValue As String
+        Dim sPreviousRowValue As String
         Dim sExpression As String
         Dim vKey As Object
         Dim vValue As Object
@@ -3387,9 +3386,9 @@ FinishOff:
             'does not check grid row or column expressions
             If InStr(1, sExpression, "$$ROW", vbTextCompare) <= 0 And InStr(1, sExpression, "$$COLUMN", vbTextCompare) <= 0 Then
                 pRow = m_pTempSavedListings.GetProperty(vKey(a))
-                sRowOID = pRow.GetProperty(CStr(vRowOID))
-                sPreviousRowOID = pRow.GetProperty(CStr(vPreviousRowOID))
-                If StrComp(sRowOID, sPreviousRowOID, vbTextCompare) = 0 Then
+                sRowValue = pRow.GetProperty(CStr(vRowOID))
+                sPreviousRowValue = pRow.GetProperty(CStr(vPreviousRowOID))
+                If StrComp(sRowValue, sPreviousRowValue, vbTextCompare) = 0 Then
                     pColumnGroup = CType(pGroupElement.Element(a), IGroupElement)
                     For b = 0 To pColumnGroup.ElementCount - 1
                         pColumnElement = pColumnGroup.Element(b)
@@ -3414,7 +3413,7 @@ FinishOff:
         Dim bReturn As Boolean
         Dim a As Object
         Dim pColumnProperties As IPropertySet
-        Dim pRow2 As IPropertySet
+        Dim pRow As IPropertySet
         Dim bBreakCol As Boolean
         Dim sCurrentFirstGroupID As String
         Dim vKey As Object
@@ -3431,9 +3430,9 @@ FinishOff:
         For a = 0 To m_pColumnDisplayOrder.Count - 1
             pColumnProperties = m_pColumnsProperties.GetProperty(vKey(a))
             bBreakCol = pColumnProperties.GetProperty("BreakColumn")
-            pRow2 = m_pTempSavedListings.GetProperty(vKey(a))
+            pRow = m_pTempSavedListings.GetProperty(vKey(a))
             If bBreakCol = True Then
-                sCurrentFirstGroupID = Left(CStr(pRow2.GetProperty(CStr(vRowOID))), 1)
+                sCurrentFirstGroupID = Left(CStr(pRow.GetProperty(CStr(vRowOID))), 1)
                 If IsNumeric(sCurrentFirstGroupID) = False Then
                     bReturn = True
                     Exit For
@@ -3450,7 +3449,7 @@ FinishOff:
         Dim pRelEnv As IEnvelope
         Dim pRelEnv2 As IEnvelope
         Dim pWrapEnv As IEnvelope
-        Dim lStep2 As Object
+        Dim lStep As Object
         Dim dSpaceAdded As Object
         Dim bLoopRepeat As Boolean
         Dim bOverlap As Boolean
@@ -3472,8 +3471,8 @@ FinishOff:
         bOverlap = False
 
         Do While bLoopRepeat = True
-            For lStep2 = 1 To m_pWrapGeometries.Count
-                pWrapEnv = CType(m_pWrapGeometries.Item(lStep2), IEnvelope)
+            For lStep = 1 To m_pWrapGeometries.Count
+                pWrapEnv = CType(m_pWrapGeometries.Item(lStep), IEnvelope)
                 ' Counts as overlap when the element's Y range meets the obstacle's Y range and its X
                 ' range meets the obstacle's X range, also when one holds the other.
                 If (pRelEnv2.YMin <= pWrapEnv.YMax And pRelEnv2.YMax >= pWrapEnv.YMin) And _
@@ -3481,7 +3480,7 @@ FinishOff:
                     bOverlap = True
                     Exit For
                 End If
-            Next lStep2
+            Next lStep
 
             If bOverlap = True Then
                 ' Moves down in 0.1 page-unit steps until clear, then adds 0.1 more as clearance.
@@ -3512,12 +3511,12 @@ FinishOff:
     ''' <returns>a polygon representing the geometry of the envelope</returns>
     ''' <remarks></remarks>
     Public Function Env2Polygon(ByRef pEnv As IEnvelope) As IPolygon
-        Dim p_GonGroup As ISegmentCollection
+        Dim pSegmentCollection As ISegmentCollection
 
 
-        p_GonGroup = New PolygonClass
-        p_GonGroup.SetRectangle(pEnv)
-        Return p_GonGroup
+        pSegmentCollection = New PolygonClass
+        pSegmentCollection.SetRectangle(pEnv)
+        Return pSegmentCollection
 
     End Function
 
@@ -3546,11 +3545,11 @@ FinishOff:
         Dim pCenterPoint As IPoint
         Dim pEnv As IEnvelope
         Dim pMap As IMap
-        Dim pRadians As Double
-        Dim pScale As Double
+        Dim dRadians As Double
+        Dim dScale As Double
         Dim pActiveView As IActiveView
-        Dim pPoint2 As IPoint
-        Dim pPoint3 As IPoint
+        Dim pRotationCenter As IPoint
+        Dim pShapeCenter As IPoint
 
         TransformRotatedPageUnitsToMapUnits = Nothing
 
@@ -3561,39 +3560,39 @@ FinishOff:
         pActiveView = pMap
         pEnv = pActiveView.Extent
 
-        pPoint2 = New Point
-        pPoint3 = New Point
+        pRotationCenter = New Point
+        pShapeCenter = New Point
 
         If IsIndexGrid = True Then
-            pPoint2.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
-            pPoint2.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
+            pRotationCenter.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
+            pRotationCenter.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
             ' Grid cell center as a fraction of the extent. Rows count from the top, hence
             ' RowCount - Row. Example: 4 rows, row 0 sits at (4 - 0 - 0.5) / 4 = 0.875 of the
             ' height; column 1 of 4 sits at 1.5 / 4 = 0.375 of the width.
-            pPoint3.X = pEnv.LowerLeft.X + (pEnv.UpperRight.X - pEnv.LowerLeft.X) * ((Col + 0.5) / ColCount)
-            pPoint3.Y = pEnv.LowerLeft.Y + (pEnv.UpperRight.Y - pEnv.LowerLeft.Y) * (((RowCount - Row) - 0.5) / RowCount)
+            pShapeCenter.X = pEnv.LowerLeft.X + (pEnv.UpperRight.X - pEnv.LowerLeft.X) * ((Col + 0.5) / ColCount)
+            pShapeCenter.Y = pEnv.LowerLeft.Y + (pEnv.UpperRight.Y - pEnv.LowerLeft.Y) * (((RowCount - Row) - 0.5) / RowCount)
         Else
-            pPoint3.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
-            pPoint3.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
+            pShapeCenter.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
+            pShapeCenter.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
             'create rotation center point.
-            pPoint2.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
-            pPoint2.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
+            pRotationCenter.X = (pEnv.LowerLeft.X + pEnv.UpperRight.X) / 2
+            pRotationCenter.Y = (pEnv.LowerLeft.Y + pEnv.UpperRight.Y) / 2
         End If
 
-        pRadians = Deg2Rad(pActiveView.ScreenDisplay.DisplayTransformation.Rotation)
+        dRadians = Deg2Rad(pActiveView.ScreenDisplay.DisplayTransformation.Rotation)
         ' One page unit expressed in map units, times map scale, gives map distance. Example:
         ' inches to meters at 1:24000 gives 0.0254 * 24000 = 609.6 m per page inch.
-        pScale = PageUnitsToMapUnits(pPageLayout, pMap)
+        dScale = PageUnitsToMapUnits(pPageLayout, pMap)
 
         With pTransform2D
             'move the shape centroid to the (0,0) coordinate
             .Move(-pCenterPoint.X, -pCenterPoint.Y)
             'move the shape to the rotated frame center point
-            .Move(pPoint3.X, pPoint3.Y)
+            .Move(pShapeCenter.X, pShapeCenter.Y)
             'scale the shape to map units around its new center point.
-            .Scale(pPoint3, pMapFrame.Map.MapScale * pScale, pMapFrame.Map.MapScale * pScale)
+            .Scale(pShapeCenter, pMapFrame.Map.MapScale * dScale, pMapFrame.Map.MapScale * dScale)
             'finally rotate the shape to the appropriate angle
-            .Rotate(pPoint2, -pRadians)
+            .Rotate(pRotationCenter, -dRadians)
         End With
 
         TransformRotatedPageUnitsToMapUnits = pTransform2D
@@ -3663,20 +3662,20 @@ FinishOff:
     Private Function IsInArray(ByVal vArray As Object, ByRef vSearchItem As Object) As Boolean
         Dim a As Object
         Dim b As Object
-        Dim lDefault As Boolean
+        Dim bFound As Boolean
 
-        lDefault = False
+        bFound = False
 
         For a = 0 To UBound(vArray)
             ' Each listed position is rounded to a whole number before comparing.
             b = FormatNumber(vArray(a), 0)
             If CInt(b) = vSearchItem Then
-                lDefault = True
+                bFound = True
                 Exit For
             End If
         Next a
 
-        IsInArray = lDefault
+        IsInArray = bFound
 
     End Function
 
@@ -3693,8 +3692,8 @@ FinishOff:
         Dim FinalText As String
         Dim CurrentText As String
         Dim lCharPosition As Object
-        Dim lCloseSquare As Object
-        Dim lOpenSquare As Object
+        Dim lCloseBracket As Object
+        Dim lOpenBracket As Object
         Dim lInfiniteLoopCatch As Object
 
         FinalText = sExpression
@@ -3709,13 +3708,13 @@ FinishOff:
 
             lInfiniteLoopCatch = lInfiniteLoopCatch + 1
             lCharPosition = Len(CurrentText)
-            lCloseSquare = InStrRev(CurrentText, ">", -1, vbTextCompare)
-            lOpenSquare = InStrRev(CurrentText, "<", -1, vbTextCompare)
+            lCloseBracket = InStrRev(CurrentText, ">", -1, vbTextCompare)
+            lOpenBracket = InStrRev(CurrentText, "<", -1, vbTextCompare)
 
             'remove the last tag if both brackets exist and the closing one follows the opening one
-            If lCloseSquare >= 1 And lOpenSquare >= 1 Then
-                If lCloseSquare > lOpenSquare Then
-                    CurrentText = Left(CurrentText, lOpenSquare - 1) & Right(CurrentText, lCharPosition - lCloseSquare)
+            If lCloseBracket >= 1 And lOpenBracket >= 1 Then
+                If lCloseBracket > lOpenBracket Then
+                    CurrentText = Left(CurrentText, lOpenBracket - 1) & Right(CurrentText, lCharPosition - lCloseBracket)
                 End If
             End If
 
