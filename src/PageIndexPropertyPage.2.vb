@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Display
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geodatabase
-Imports ESRI.ArcGIS.System
+Imports ESRI.ArcGIS.esriSystem
 
 Partial Public Class PageIndexPropertyPage
     Inherits UserControl
