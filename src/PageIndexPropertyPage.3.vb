@@ -1,8 +1,0 @@
-Imports ESRI.ArcGIS.Framework
-Imports System.Runtime.InteropServices
-
-Partial Public Class PageIndexPropertyPage
-    Inherits UserControl
-    Implements IComPropertyPage
-
-End Class

@@ -1,4 +1,0 @@
-Partial Class PageIndexPropertyPage
-    Inherits System.Windows.Forms.UserControl
-
-End Class
