@@ -189,7 +189,6 @@ Partial Public Class PageIndexPropertyPage
                 SetPageDirty(False)
             End If
         Catch ex As Exception
-            '*****CENTRAL ERROR HANDLER ERROR TRAP INSERTED
             'The following code provides common error handling
             FENDEVEXExceptionHandler.HandledExceptionManager.ShowDialog("An error has occured while attempting to apply page index properties." & vbCrLf, "", "", ex, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, FENDEVEXExceptionHandler.HandledExceptionManager.UserErrorDefaultButton.Default)
         End Try
